@@ -1,0 +1,14 @@
+using System.Collections.Generic;
+using Dortarix.QuareVex.General.Event;
+
+namespace Dortarix.QuareVex.General
+{
+    /// <summary>
+    /// Reports a change in component location, listing the affected nodes.
+    /// </summary>
+    public interface IComponentLocationEventValue : ICommonEventValue
+    {   
+        IList<INodeInfo> Nodes { get; }
+        ComponentLocation EventType { get; }
+    }
+}

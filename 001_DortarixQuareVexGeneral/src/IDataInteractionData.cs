@@ -1,0 +1,10 @@
+namespace Dortarix.QuareVex.General
+{
+    /// <summary>
+    /// Stored settings for a data interaction.
+    /// </summary>
+    public interface IDataInteractionData : IData
+    {
+        string URL { get; set; }
+    }
+}

@@ -1,0 +1,7 @@
+namespace Dortarix.QuareVex.General
+{
+	public interface ISupervisorEventValue : ICommonEventValue
+	{
+		ISupervisor Supervisor { get; }
+	}
+}

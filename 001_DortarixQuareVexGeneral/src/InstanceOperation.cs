@@ -1,0 +1,10 @@
+namespace Dortarix.QuareVex.General
+{
+    public enum InstanceOperation
+    {
+        Boot,
+        Suspend,
+        ForceSuspend,
+        Delete
+    }
+}

@@ -1,0 +1,10 @@
+namespace Dortarix.QuareVex.General
+{
+	public enum ServiceOperation
+	{
+		Start,
+		Suspend,
+		Stop,
+        ForceSuspend
+	}
+}

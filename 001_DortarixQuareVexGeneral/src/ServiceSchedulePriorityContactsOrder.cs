@@ -1,0 +1,9 @@
+namespace Dortarix.QuareVex.General
+{
+	public enum ServiceSchedulePriorityContactsOrder
+	{
+		AutoRescheduledFirst = 820,
+
+		NewFirst = 821,
+	}
+}

@@ -1,0 +1,8 @@
+namespace Dortarix.QuareVex.General
+{
+	public enum SortingAlgorithm
+	{
+		DefaultSortingAlgorithm			= 710,
+		CustomizedSortingAlgorithm		= 711
+	}
+}

@@ -1,0 +1,7 @@
+namespace Dortarix.QuareVex.General.Trace
+{
+	/// <summary>
+	/// FileHeaderDelegate delegate.
+	/// </summary>
+	public delegate void FileHeaderDelegate(TraceClient traceClient);
+}
