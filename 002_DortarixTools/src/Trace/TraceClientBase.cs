@@ -7,7 +7,7 @@ using System.Security.AccessControl;
 using System.Text;
 using System.Threading;
 using Dortarix.Tools.Remoting;
-using Dortarix.Tools.SharpZipLib.Zip;
+using ICSharpCode.SharpZipLib.Zip;
 
 namespace Dortarix.Tools.Trace
 {
@@ -172,7 +172,7 @@ namespace Dortarix.Tools.Trace
 
 		private Dictionary<int, int> lastHandledExceptions = new Dictionary<int, int>();
 
-		public static void WriteToEventViewer(string message, Exception ex)
+		public static void WriteToEventViewer(string message, Exception ex = null)
 		{
 			EventViewer.WriteEntry("QuareVex", message + ((ex != null) ? (Environment.NewLine + ex.Message + Environment.NewLine + ex.StackTrace) : ""), EventLogEntryType.Warning);
 		}
@@ -327,7 +327,7 @@ namespace Dortarix.Tools.Trace
 						catch
 						{
 						}
-						zipFile = new ZipFile(fileStream);
+						zipFile = fileStream.Length == 0 ? ZipFile.Create(fileStream) : new ZipFile(fileStream);
 						if (!string.IsNullOrEmpty(traceParameters.ZipPassword))
 						{
 							zipFile.Password = traceParameters.ZipPassword;

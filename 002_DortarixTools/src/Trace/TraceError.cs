@@ -5,7 +5,7 @@ using System.Security.AccessControl;
 using System.Text;
 using System.Threading;
 using Dortarix.Tools.Remoting;
-using Dortarix.Tools.SharpZipLib.Zip;
+using ICSharpCode.SharpZipLib.Zip;
 
 namespace Dortarix.Tools.Trace
 {
@@ -134,7 +134,7 @@ namespace Dortarix.Tools.Trace
 						catch
 						{
 						}
-						zipFile = new ZipFile(fileStream);
+						zipFile = fileStream.Length == 0 ? ZipFile.Create(fileStream) : new ZipFile(fileStream);
 						if (!string.IsNullOrEmpty(zipPassword))
 						{
 							zipFile.Password = zipPassword;

@@ -7,7 +7,7 @@ using System.Security.AccessControl;
 using System.Security.Cryptography;
 using System.Threading;
 using Dortarix.Tools.Remoting;
-using Dortarix.Tools.SharpZipLib.Zip;
+using ICSharpCode.SharpZipLib.Zip;
 using Dortarix.Tools.TextUtil;
 
 namespace Dortarix.Tools.Trace
@@ -362,7 +362,7 @@ namespace Dortarix.Tools.Trace
 
                         fs = new FileStream(zipFileName, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None);
 
-                        zf = new ZipFile(fs);
+                        zf = fs.Length == 0 ? ICSharpCode.SharpZipLib.Zip.ZipFile.Create(fs) : new ZipFile(fs);
                         if (!string.IsNullOrEmpty(zipPassword))
                         {
                             zf.Password = zipPassword;
