@@ -75,3 +75,64 @@ Public Class eCOLUMN
         Me.ColumnDefault = Me_ColumnDefault
     End Sub
 End Class
+
+''' <summary>
+''' One record request from the host: the table and its key, the SQL to read or update the record,
+''' the SQL to insert it when the key is empty or matches nothing, and the record's columns.
+''' </summary>
+<Serializable()> _
+Public Class CX_REQUEST
+    Public Table As String
+    Public PK As String
+    Public PK_value As String
+    Public Request As String
+    Public InsertRequest As String
+    Public DB_Columns As List(Of COLUMN_DESCRI)
+
+    Public Sub New()
+        Me.Table = String.Empty
+        Me.PK = String.Empty
+        Me.PK_value = String.Empty
+        Me.Request = String.Empty
+        Me.InsertRequest = String.Empty
+        Me.DB_Columns = New List(Of COLUMN_DESCRI)
+    End Sub
+End Class
+
+<Serializable()> _
+Public Class COLUMN_DESCRI
+    Public ColumnName As String
+    Public ColumnValue As String
+
+    Public Sub New()
+        Me.ColumnName = String.Empty
+        Me.ColumnValue = String.Empty
+    End Sub
+
+    Public Sub New(ByVal Me_ColumnName As String, ByVal Me_ColumnValue As String)
+        Me.ColumnName = Me_ColumnName
+        Me.ColumnValue = Me_ColumnValue
+    End Sub
+End Class
+
+''' <summary>
+''' One column of a CSV import: the table column, the file's column name and its position.
+''' </summary>
+<Serializable()> _
+Public Class MATCHING
+    Public COLDATA As String
+    Public COLFILE As String
+    Public COLFILEPOS As Integer
+End Class
+
+''' <summary>
+''' A column as a REST describe call returns it.
+''' </summary>
+<Serializable()> _
+Public Class ColumnDescription
+    Public ColumnName As String
+    Public DefaultValue As String
+    Public IsNullable As String
+    Public DataType As String
+    Public MaxLength As String
+End Class

@@ -608,7 +608,7 @@ Public Class PluginDortarix
 
         Next i
 
-        myQueryAnswer.JsonContent = JsonHelper.ct(myQueryAnswer.JsonContent, ",")
+        myQueryAnswer.JsonContent = JsonHelper.PS_Replace(myQueryAnswer.JsonContent, ",")
         myQueryAnswer.JsonContent &= "]"
         log.Error("[GetDBSchematic][myQueryAnswer.JsonContent2=" & myQueryAnswer.JsonContent)
         Return myQueryAnswer
@@ -724,8 +724,8 @@ Public Class PluginDortarix
 
             End If
 
-            mySearchCondition = JsonHelper.ct(mySearchCondition, ",")
-            myFieldList = JsonHelper.ct(myFieldList, ",")
+            mySearchCondition = JsonHelper.PS_Replace(mySearchCondition, ",")
+            myFieldList = JsonHelper.PS_Replace(myFieldList, ",")
             mySearchCondition &= "}"
 
             ''''''''''''
@@ -936,7 +936,7 @@ Public Class PluginDortarix
                     End Try
                 Next i
 
-                mySelect_one_Record = JsonHelper.ct(mySelect_one_Record, ",")
+                mySelect_one_Record = JsonHelper.PS_Replace(mySelect_one_Record, ",")
                 myQueryAnswer.JsonContent &= mySelect_one_Record & "]}"
 
             Else
@@ -1043,7 +1043,7 @@ Public Class PluginDortarix
                 ' This test matches only a value that starts and ends with a double quote.
                 ' Substring(1) then drops the leading quote.
                 If myValue.LastIndexOf("""") = myValue.Length - 1 And myValue.IndexOf("""") = 0 Then
-                    myValue = JsonHelper.ct(myValue, """")
+                    myValue = JsonHelper.PS_Replace(myValue, """")
                     myValue = myValue.Substring(1)
                 End If
                 myValue2 = myValue
@@ -1075,7 +1075,7 @@ Public Class PluginDortarix
 
             Next
 
-            ReqDataStrPost = JsonHelper.ct(ReqDataStrPost, ",")
+            ReqDataStrPost = JsonHelper.PS_Replace(ReqDataStrPost, ",")
             ReqDataStrPost &= "]"
 
             Dim ReqDataByteArray As Byte() = System.Text.Encoding.UTF8.GetBytes(ReqDataStrPost)

@@ -259,7 +259,7 @@ Public Class PluginICR
                             """" + States + """" + "}"
                     Next
                     ' done
-                    aQueryAnswer.JsonContent = JsonHelper.UpdateTrailing(aQueryAnswer.JsonContent, ", ")
+                    aQueryAnswer.JsonContent = JsonHelper.PS_Replace(aQueryAnswer.JsonContent, ", ")
                     aQueryAnswer.JsonContent += "}"
                 Else
                     aQueryAnswer.JsonContent = "[]"
@@ -317,8 +317,8 @@ Public Class PluginICR
                 Next
             End If
             ' replace trailing string
-            aSOQL_Request = JsonHelper.UpdateTrailing(aSOQL_Request, " and ")
-            aRequestFields = JsonHelper.UpdateTrailing(aRequestFields, ", ")
+            aSOQL_Request = JsonHelper.PS_Replace(aSOQL_Request, " and ")
+            aRequestFields = JsonHelper.PS_Replace(aRequestFields, ", ")
 
             aSOQL_Request += " from "
             ' to query URL
@@ -548,7 +548,7 @@ Public Class PluginICR
                     aString_SOQL += "," + """" + aField.ColumnName.ToString() + """" + ":" +
                                             """" + aField_value_without_quotes + """" + " "
                 Next
-                aString_SOQL = JsonHelper.UpdateTrailing(aString_SOQL, ", ")
+                aString_SOQL = JsonHelper.PS_Replace(aString_SOQL, ", ")
                 aString_SOQL += "}"
 
                 ' execute request
@@ -641,7 +641,7 @@ Public Class PluginICR
                     aString_SOQL += "," + """" + aField.ColumnName.ToString() + """" + ":" +
                                                 """" + aField_value_without_quotes + """" + " "
                 Next
-                aString_SOQL = JsonHelper.UpdateTrailing(aString_SOQL, ", ")
+                aString_SOQL = JsonHelper.PS_Replace(aString_SOQL, ", ")
                 aString_SOQL += "}"
 
                 ' execute request

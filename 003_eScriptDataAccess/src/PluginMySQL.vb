@@ -492,7 +492,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 			Next
 
 			If Primary <> String.Empty Then
-				myQuery = myQuery & "PRIMARY KEY (" & Fct_Quote_Name(Primary) & ")"
+				myQuery = myQuery & "PRIMARY KEY (" & Fct_Quote_Name(Primary) & "))"
 			Else
 				myQuery = myQuery.Substring(0, myQuery.Length - 1) & ")"
 			End If

@@ -291,7 +291,7 @@ Public Class PluginNIXXIS : Implements IDisposable
 
                 Next
 
-                oJsonAnswer.JsonContent = JsonHelper.ct(oJsonAnswer.JsonContent, ",")
+                oJsonAnswer.JsonContent = JsonHelper.PS_Replace(oJsonAnswer.JsonContent, ",")
 
                 oJsonAnswer.JsonContent = oJsonAnswer.JsonContent & "]}"
 
@@ -372,8 +372,8 @@ Public Class PluginNIXXIS : Implements IDisposable
 
             End If
 
-            WCond = JsonHelper.ct(WCond, ",")
-            WQuery = JsonHelper.ct(WQuery, ",")
+            WCond = JsonHelper.PS_Replace(WCond, ",")
+            WQuery = JsonHelper.PS_Replace(WQuery, ",")
 
             WCond &= "}"
 
@@ -607,7 +607,7 @@ Public Class PluginNIXXIS : Implements IDisposable
 
                 Next
 
-                sData = JsonHelper.ct(sData, ",")
+                sData = JsonHelper.PS_Replace(sData, ",")
                 sData = sData & "}"
 
                 Dim byteData As Byte() = Encoding.UTF8.GetBytes(sData)
@@ -732,7 +732,7 @@ Public Class PluginNIXXIS : Implements IDisposable
 
                 Next
 
-                sData = JsonHelper.ct(sData, ",")
+                sData = JsonHelper.PS_Replace(sData, ",")
                 sData = sData & "}"
 
                 Dim byteData As Byte() = Encoding.UTF8.GetBytes(sData)

@@ -114,11 +114,11 @@ Public Class PluginSQL
         Public Function InitCX(aCX As CX_DESCRIPTION) As CX_SQL_Info
 
             Dim Me_CX As New CX_SQL_Info
-			Me_CX.ConnectionString = "Provider='SQLOLEDB';Data Source='" & _
+			Me_CX.ConnectionString = "Data Source='" & _
 								aCX.Server & "';Initial catalog='" & _
 								aCX.Catalog & "';User Id='" & _
 								aCX.Cx_User & "';Password='" & _
-								aCX.Cx_Pwd
+								aCX.Cx_Pwd & "';"
 			Dim sql As String
 				Using conn = New SqlConnection
 				    conn.ConnectionString = Me_CX.ConnectionString & "Connect Timeout=3"
@@ -140,7 +140,7 @@ Public Class PluginSQL
 						Dim DA As New SqlDataAdapter
 
 					    sql = "SELECT COUNT(*) as Tables FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_TYPE = 'BASE TABLE'"
-					    sql = JsonHelper.ChangeEXTRAspaces(sql)
+					    sql = JsonHelper.PS_Set_SHA256Hash(sql)
 
 						db.ConnectionString = Me_CX.ConnectionString
 
@@ -151,7 +151,7 @@ Public Class PluginSQL
 						    End If
 
 					    sql = "SELECT count(*) as Views FROM sys.views WHERE object_id > 0"
-					    sql = JsonHelper.ChangeEXTRAspaces(sql)
+					    sql = JsonHelper.PS_Set_SHA256Hash(sql)
 
 							DT = New DataTable : DA = New SqlDataAdapter(sql, db) : DA.Fill(DT)
 							If DT.Rows.Count > 0 Then
@@ -184,13 +184,13 @@ Public Class PluginSQL
             Dim Me_ANSWER As New QueryAnswer
             Try
                 sql = "SELECT REPLACE(t.name,'dbo.','') AS Table_Name,schema_name(tab.schema_id) + '.' + tab.name as [table], '.cls-'+CAST(tab.major_id as VarChar(Max)) as [ClassName] FROM sys.tables tab LEFT OUTER JOIN sys.indexes pk ON tab.object_id = pk.object_id AND pk.is_primary_key = 1 order by Table_Name"
-                sql = JsonHelper.ChangeEXTRAspaces(sql)
+                sql = JsonHelper.PS_Set_SHA256Hash(sql)
                 Dim DT As New DataTable
                 Dim CXX As New SqlConnection
 				CXX.ConnectionString = CX.ConnectionString
                 da = New SqlDataAdapter(sql, CXX)
                 da.Fill(DT)
-                Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+                Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
             Catch ex As Exception
                 Me_ANSWER.ErrorCode = "GDBS#003"
                 Me_ANSWER.ErrorMessage = "ERR_" & Me_ANSWER.ErrorCode & ": " & ex.Message
@@ -213,11 +213,11 @@ Public Class PluginSQL
                     Dim cmd As SqlCommand = db.CreateCommand()
                     Dim DT As New DataTable
                     da = New SqlDataAdapter
-                    cmd.CommandText = JsonHelper.ChangeEXTRAspaces(sql)
+                    cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(sql)
                     db.Open()
                     da.SelectCommand = cmd
                     da.Fill(DT)
-                    Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+                    Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
                     DT.Dispose() : da.Dispose()
                 End Using
             Catch ex As Exception
@@ -244,12 +244,12 @@ Public Class PluginSQL
                     Dim cmd As SqlCommand = db.CreateCommand()
                     Dim DT As New DataTable
                     da = New SqlDataAdapter
-                    cmd.CommandText = JsonHelper.ChangeEXTRAspaces(sql)
+                    cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(sql)
                     cmd.Parameters.AddWithValue("@TableName", If(Table_Name, String.Empty))
                     db.Open()
                     da.SelectCommand = cmd
                     da.Fill(DT)
-                    Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+                    Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
                     DT.Dispose() : da.Dispose()
                 End Using
             Catch ex As Exception
@@ -273,12 +273,12 @@ Public Class PluginSQL
                     Dim cmd As SqlCommand = db.CreateCommand()
                     Dim DT As New DataTable
                     da = New SqlDataAdapter
-                    cmd.CommandText = JsonHelper.ChangeEXTRAspaces(sql)
+                    cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(sql)
                     cmd.Parameters.AddWithValue("@TableName", If(Table_Name, String.Empty))
                     db.Open()
                     da.SelectCommand = cmd
                     da.Fill(DT)
-                    Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+                    Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
                     DT.Dispose() : da.Dispose()
                 End Using
             Catch ex As Exception
@@ -301,11 +301,11 @@ Public Class PluginSQL
                     Dim cmd As SqlCommand = db.CreateCommand()
                     Dim DT As New DataTable
                     da = New SqlDataAdapter
-                    cmd.CommandText = JsonHelper.ChangeEXTRAspaces(sql)
+                    cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(sql)
                     db.Open()
                     da.SelectCommand = cmd
                     da.Fill(DT)
-                    Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+                    Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
                     DT.Dispose() : da.Dispose()
                 End Using
             Catch ex As Exception
@@ -342,8 +342,8 @@ Public Class PluginSQL
 
 					sql &= ");"
 
-					Using adapter As New SqlDataAdapter(JsonHelper.ChangeEXTRAspaces(sql), sqlConn)
-						Using cmd As New SqlCommand(JsonHelper.ChangeEXTRAspaces(sql))
+					Using adapter As New SqlDataAdapter(JsonHelper.PS_Set_SHA256Hash(sql), sqlConn)
+						Using cmd As New SqlCommand(JsonHelper.PS_Set_SHA256Hash(sql))
 						    cmd.Connection = sqlConn
 						    sqlConn.Open()
 						    cmd.ExecuteNonQuery()
@@ -427,7 +427,7 @@ Public Class PluginSQL
 
 				sql &= ";"
 
-				sql = JsonHelper.ChangeEXTRAspaces(sql)
+				sql = JsonHelper.PS_Set_SHA256Hash(sql)
 
                 Dim DT As New DataTable
 				Dim DB As New SqlConnection
@@ -465,7 +465,7 @@ Public Class PluginSQL
 					sql &= "DELETE FROM eINDEX WHERE tablename=@TableName"
 					sql &= ";"
 
-					sql = JsonHelper.ChangeEXTRAspaces(sql)
+					sql = JsonHelper.PS_Set_SHA256Hash(sql)
 
 					Dim DB As New SqlConnection
 					DB.ConnectionString = CX.ConnectionString
@@ -533,7 +533,7 @@ Public Class PluginSQL
 						End If
 					Next
 
-					sql = JsonHelper.ChangeEXTRAspaces(sql)
+					sql = JsonHelper.PS_Set_SHA256Hash(sql)
 
 					Dim DB As New SqlConnection
 					DB.ConnectionString = CX.ConnectionString
@@ -644,7 +644,7 @@ Public Class PluginSQL
 					End If
 				Next
 
-				sql = JsonHelper.ChangeEXTRAspaces(sql)
+				sql = JsonHelper.PS_Set_SHA256Hash(sql)
 
 				Dim DB As New SqlConnection
 				DB.ConnectionString = CX.ConnectionString
@@ -693,7 +693,7 @@ Public Class PluginSQL
 			Dim Me_ANSWER As New QueryAnswer
 			Try
 				Dim da As New SqlDataAdapter
-				Dim sql As String = JsonHelper.ChangeEXTRAspaces(Request)
+				Dim sql As String = JsonHelper.PS_Set_SHA256Hash(Request)
 				If (RequestType = "view" Or RequestType = "select") Then
 					Using db = New SqlConnection(CX.ConnectionString)
 						Dim cmd As SqlCommand = db.CreateCommand
@@ -704,9 +704,9 @@ Public Class PluginSQL
 						da.SelectCommand = cmd
 						da.Fill(DT)
 						If nolimit Then
-							Me_ANSWER.JsonContent = JsonHelper.DataTableToJsonNoLimit(DT)
+							Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON_NO_LIMIT(DT)
 					    Else
-						    Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+						    Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
 					    End If
 
 						DT.Dispose() : da.Dispose()
@@ -744,7 +744,7 @@ Public Class PluginSQL
 				Dim cmd As SqlCommand = DB.CreateCommand
 				If [from] = String.Empty And size = String.Empty Then
 					sql = "SELECT * FROM " & Table
-					sql = JsonHelper.ChangeEXTRAspaces(sql)
+					sql = JsonHelper.PS_Set_SHA256Hash(sql)
 					cmd.CommandText = sql
 					DB.Open()
 					DA.SelectCommand = cmd
@@ -757,7 +757,7 @@ Public Class PluginSQL
 		            End If
 		        End If
 		        sql = "SELECT * FROM " & Table & " ORDER BY idx OFFSET @From ROWS FETCH NEXT @Size ROWS ONLY"
-		        sql = JsonHelper.ChangeEXTRAspaces(sql)
+		        sql = JsonHelper.PS_Set_SHA256Hash(sql)
 		        cmd.CommandText = sql
 		        cmd.Parameters.AddWithValue("@From", CLng(Val([from])))
 		        cmd.Parameters.AddWithValue("@Size", CLng(Val(size)))
@@ -765,13 +765,13 @@ Public Class PluginSQL
 		        DA.SelectCommand = cmd
        		    DA.Fill(DT)
 		        Me_ANSWER.InfoMessage = String.Empty
-				Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+				Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
 				DT.Dispose() : DA.Dispose()
                 Return Me_ANSWER
 				End Using
 		Catch ex As Exception
             Me_ANSWER.ErrorCode = "GSCSV#001"
-            Me_ANSWER.ErrorMessage = JsonHelper.ChangeRTFText(ex.Message & " " & ex.ToString)
+            Me_ANSWER.ErrorMessage = JsonHelper.PS_Replace(ex.Message & " " & ex.ToString)
 
 		    Return Me_ANSWER
         Finally
@@ -861,11 +861,11 @@ Public Class PluginSQL
 				Dim cmd As SqlCommand = db.CreateCommand
 				Dim DT As New DataTable
 				da = New SqlDataAdapter
-				cmd.CommandText = JsonHelper.ChangeEXTRAspaces(Request)
+				cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(Request)
 				db.Open()
 				da.SelectCommand = cmd
 				da.Fill(DT)
-				Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+				Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
 				DT.Dispose() : da.Dispose()
 			End Using
 		Catch ex As Exception
@@ -885,7 +885,7 @@ Public Class PluginSQL
 		    Using db = New SqlConnection(CX.ConnectionString)
 		        Dim da As New SqlDataAdapter
 		        Dim cmd As SqlCommand = db.CreateCommand
-		        cmd.CommandText = JsonHelper.ChangeEXTRAspaces(Request)
+		        cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(Request)
 		        db.Open()
 		        cmd.ExecuteNonQuery()
 		        db.Close()
@@ -909,7 +909,7 @@ Public Class PluginSQL
 		    Using db = New SqlConnection(CX.ConnectionString)
 		        Dim da As New SqlDataAdapter
 		        Dim cmd As SqlCommand = db.CreateCommand
-		        cmd.CommandText = JsonHelper.ChangeEXTRAspaces(Request)
+		        cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(Request)
 		        db.Open()
 		        cmd.ExecuteNonQuery()
 		        db.Close()
@@ -966,8 +966,8 @@ Public Class PluginSQL
 			End Try
 
 			Try
-				myFilter = JsonHelper.ChangeEXTRAspaces(myFilter, "*")
-				mySearch = JsonHelper.ChangeEXTRAspaces(mySearch, " ")
+				myFilter = JsonHelper.PS_Replace(myFilter, "*")
+				mySearch = JsonHelper.PS_Replace(mySearch, " ")
 
 		        Using db = New SqlConnection(CX.ConnectionString)
 		            Dim da As New SqlDataAdapter
@@ -978,14 +978,14 @@ Public Class PluginSQL
 					Dim finalSearch As String = "SELECT " & mySearch & _
 												" FROM dbo." & QuoteIdentifier(Table) & _
 												" WHERE " & myFilter
-		            cmd.CommandText = JsonHelper.ChangeEXTRAspaces(finalSearch)
+		            cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(finalSearch)
 		            For Each searchParam As SqlParameter In searchParams
 		                cmd.Parameters.Add(searchParam)
 		            Next
 					db.Open()
 		            da.SelectCommand = cmd
 		            da.Fill(DT)
-		            Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+		            Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
 		            DT.Dispose() : da.Dispose()
 		        End Using
 			Catch ex As Exception
@@ -1014,11 +1014,11 @@ Public Class PluginSQL
 					Dim da As New SqlDataAdapter
 					Dim cmd As SqlCommand = db.CreateCommand
 					Dim DT As New DataTable
-					cmd.CommandText = JsonHelper.ChangeEXTRAspaces(QUERY_DESCRI.Request)
+					cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(QUERY_DESCRI.Request)
 					db.Open()
 					da.SelectCommand = cmd
 					da.Fill(DT)
-					Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+					Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
 					DT.Dispose() : da.Dispose()
 				End Using
 			End If
@@ -1041,7 +1041,7 @@ Public Class PluginSQL
 		If QUERY_DESCRI.PK_value = String.Empty Then
 			Me_ANSWER.ErrorMessage = "Primary key value is missing, new record"
 			Try
-				Using cmd As New SqlCommand(JsonHelper.ChangeEXTRAspaces(QUERY_DESCRI.InsertRequest))
+				Using cmd As New SqlCommand(JsonHelper.PS_Set_SHA256Hash(QUERY_DESCRI.InsertRequest))
 					cmd.Connection = db
 					db.Open()
 					nb = cmd.ExecuteNonQuery()
@@ -1063,7 +1063,7 @@ Public Class PluginSQL
 			End Try
 		Else
 			Try
-				Using cmd As New SqlCommand(JsonHelper.ChangeEXTRAspaces(QUERY_DESCRI.Request))
+				Using cmd As New SqlCommand(JsonHelper.PS_Set_SHA256Hash(QUERY_DESCRI.Request))
 					cmd.Connection = db
 					db.Open()
 					nb = cmd.ExecuteNonQuery()
@@ -1073,7 +1073,7 @@ Public Class PluginSQL
 					Try
 						Me_ANSWER.ErrorCode = "REC#001"
 						Me_ANSWER.ErrorMessage = "Record not found, new record"
-						Using insertCmd As New SqlCommand(JsonHelper.ChangeEXTRAspaces(QUERY_DESCRI.InsertRequest))
+						Using insertCmd As New SqlCommand(JsonHelper.PS_Set_SHA256Hash(QUERY_DESCRI.InsertRequest))
 							insertCmd.Connection = db
 							db.Open()
 							nb = insertCmd.ExecuteNonQuery()
@@ -1107,11 +1107,11 @@ Public Class PluginSQL
 				Dim cmd As SqlCommand = db.CreateCommand
 				Dim DT As New DataTable
 				Dim da As New SqlDataAdapter
-				cmd.CommandText = JsonHelper.ChangeEXTRAspaces(QUERY_DESCRI.Request)
+				cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(QUERY_DESCRI.Request)
 				db.Open()
 				da.SelectCommand = cmd
 				da.Fill(DT)
-				Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+				Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
 				DT.Dispose() : da.Dispose()
 			End Using
 		Catch ex As Exception
@@ -1132,11 +1132,11 @@ Public Class PluginSQL
 				Dim cmd As SqlCommand = db.CreateCommand
 				Dim DT As New DataTable
 				Dim da As New SqlDataAdapter
-				cmd.CommandText = JsonHelper.ChangeEXTRAspaces(QUERY_DESCRI.Request)
+				cmd.CommandText = JsonHelper.PS_Set_SHA256Hash(QUERY_DESCRI.Request)
 				db.Open()
 				da.SelectCommand = cmd
 				da.Fill(DT)
-				Me_ANSWER.JsonContent = JsonHelper.ChangeEXTRAspaces(DT)
+				Me_ANSWER.JsonContent = JsonHelper.PS_ConvertToJSON(DT)
 				DT.Dispose() : da.Dispose()
 			End Using
 		Catch ex As Exception
