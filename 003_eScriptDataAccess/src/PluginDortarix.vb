@@ -404,6 +404,7 @@ Public Class PluginDortarix
 
             Dim myResponse As String
             myResponse = myStreamReader.ReadToEnd
+            myStreamReader.Close()
 
             If myResponse <> String.Empty Then    ''<!> ERROR 401 : token obsolete
                 Dim myJSonFinal As JObject = JObject.Parse(myResponse)
@@ -513,6 +514,7 @@ Public Class PluginDortarix
 
                     Dim myResponse As String
                     myResponse = myStreamReader.ReadToEnd
+                    myStreamReader.Close()
 
                     If myResponse <> String.Empty Then    ''<!> ERROR 401 : token obsolete
                         log.Error("[GetDBSchematic][myJSON_Descriptif_Table=" & myResponse)
