@@ -303,13 +303,13 @@ Public Class PluginICR
                     Next
                     aParam = CheckFieldName(aParam)
 
-                    aRequestFields += """" + aParam + ", "
+                    aRequestFields += aParam + ", "
 
                     If aValue = String.Empty Then
-                        aSOQL_Request += """" + aParam +
+                        aSOQL_Request += aParam +
                                      " != null and "
                     Else
-                        aSOQL_Request += """" + aParam +
+                        aSOQL_Request += aParam +
                                      " = '" +
                                      JsonText(aValue.Replace("\", "\\").Replace("'", "\'")) +
                                      "' and "
@@ -516,7 +516,7 @@ Public Class PluginICR
                 If QUERY_DESCRI.Table = "contact" Then
                     aString_SOQL = "{" + """Last_Name""" + ":" +
                                                 """" + aContact_ObjectId + """" + " " +
-                                                "}"
+                                                String.Empty
                 ElseIf QUERY_DESCRI.Table = "account" Then
                     ' Can't create an Account :not an object Table
                     aQueryRes.JsonContent = String.Empty
@@ -612,11 +612,11 @@ Public Class PluginICR
                 If QUERY_DESCRI.Table = "contact" Then
                     aString_SOQL = "{" + """Last_Name""" + ":" +
                                                     """" + QUERY_DESCRI.PK_value + """" + " " +
-                                                    "}"
+                                                    String.Empty
                 ElseIf QUERY_DESCRI.Table = "account" Then
                     aString_SOQL = "{" + """Id""" + ":" +
                                                       """" + QUERY_DESCRI.PK_value + """" + " " +
-                                                      "}"
+                                                      String.Empty
                 End If
 
                 For Each aField As COLUMN_DESCRI In QUERY_DESCRI.DB_Columns

@@ -186,6 +186,7 @@ Public Class PluginNIXXIS : Implements IDisposable
             sRDescription = New StreamReader(StreamD)
 
             sDTables = sRDescription.ReadToEnd
+            sRDescription.Close()
 
             ' A body that is not a JSON array throws here. Tables is the number of array elements.
             aJArrDesc = JArray.Parse(sDTables)
@@ -235,6 +236,7 @@ Public Class PluginNIXXIS : Implements IDisposable
 
             'Get datas in STRING format
             Dim sDTables As String = sR.ReadToEnd
+            sR.Close()
 
             ' An empty description body skips every per-table call.
             If sDTables <> String.Empty Then
@@ -270,6 +272,7 @@ Public Class PluginNIXXIS : Implements IDisposable
 
                         sR = New StreamReader(Stream)
                         Dim sColumnDesc As String = sR.ReadToEnd
+                        sR.Close()
 
                         '                  Si la table a au moins une colonne
                         If sColumnDesc <> String.Empty Then

@@ -1,5 +1,6 @@
-// Stand-in for the contact-list REST service that PluginDortarix calls (the real one can't be had
-// here): token, service and field lists, search, read and update of members, records kept in memory.
+// Stand-in for the REST services that the eScript plug-ins call (the real ones can't be had here),
+// on 127.0.0.1: PluginDortarix's contact lists, PluginICR's accounts and contacts, PluginNIXXIS's
+// table descriptions and records. Records are kept in memory, seeded from standin.json.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -99,11 +100,12 @@ namespace RestStandIn
             string path = request.Url.AbsolutePath.TrimEnd('/');
             string body = ReadBody(request);
 
-            if (request.HttpMethod == "POST" && path == "/connect/token")
+            string api = path == "/connect/token" ? "dortarix" : path == "/services/oauth2/token" ? "icr" : path == "/api/auth/token" ? "nixxis" : null;
+            if (request.HttpMethod == "POST" && api != null)
             {
                 var form = body.Split('&').Select(p => p.Split('=')).ToDictionary(p => Uri.UnescapeDataString(p[0]), p => p.Length > 1 ? Uri.UnescapeDataString(p[1].Replace('+', ' ')) : "");
-                bool known = settings["clients"].Any(c => (string)c["client_id"] == form["client_id"] && (string)c["client_secret"] == form["client_secret"]
-                    && (string)c["username"] == form["username"] && (string)c["password"] == form["password"]);
+                JToken users = settings[api][api == "dortarix" ? "clients" : "users"];
+                bool known = users.Any(c => c.Children<JProperty>().All(field => form.ContainsKey(field.Name) && form[field.Name] == (string)field.Value));
                 if (!known)
                 {
                     Reply(context, 400, new JObject { ["error"] = "invalid_grant" });
@@ -123,6 +125,11 @@ namespace RestStandIn
                     Reply(context, 401, new JObject { ["error"] = "unauthorized" });
                     return;
                 }
+            }
+            if (path.StartsWith("/services/data/v28.0/"))
+            {
+                HandleIcr(context, request.HttpMethod, path.Substring("/services/data/v28.0/".Length), body);
+                return;
             }
 
             Match match;
@@ -195,15 +202,107 @@ namespace RestStandIn
                 }
                 Reply(context, 200, found);
             }
+            else if (request.HttpMethod == "GET" && path == "/api/describe/tables")
+            {
+                Reply(context, 200, settings["nixxis"]["tables"]);
+            }
+            else if (request.HttpMethod == "GET" && (match = Regex.Match(path, "^/api/describe/tables/([^/]+)$")).Success)
+            {
+                Reply(context, 200, settings["nixxis"]["columns"][match.Groups[1].Value] ?? new JArray());
+            }
+            else if (request.HttpMethod == "GET" && (match = Regex.Match(path, "^/api/([^/]+)/([^/]+)$")).Success)
+            {
+                JToken record = settings["nixxis"]["records"][match.Groups[1].Value]?[match.Groups[2].Value];
+                Reply(context, record == null ? 404 : 200, record ?? new JObject { ["error"] = "no record" });
+            }
             else
             {
                 Reply(context, 404, new JObject { ["error"] = "no route " + request.HttpMethod + " " + path });
             }
         }
 
+        private int nextId;
+
+        // PluginICR: accounts and contacts under sobjects, a query of "select F = 'v' and G != null from".
+        private void HandleIcr(HttpListenerContext context, string method, string path, string body)
+        {
+            var records = (JObject)settings["icr"]["records"];
+            lock (records)
+            {
+                Match match;
+                if (method == "GET" && path == "sobjects/account/describe")
+                {
+                    Reply(context, 200, new JObject { ["fields"] = settings["icr"]["accountFields"] });
+                }
+                else if (method == "GET" && (match = Regex.Match(path, "^sobjects/account/([^/]+)$")).Success)
+                {
+                    var account = (JObject)records["account"][match.Groups[1].Value];
+                    if (account == null)
+                    {
+                        Reply(context, 404, new JObject { ["error"] = "no account" });
+                        return;
+                    }
+                    JToken contact = ((JObject)records["contact"]).Properties().Select(p => p.Value).FirstOrDefault(c => (string)c["AccountId"] == match.Groups[1].Value);
+                    Reply(context, 200, new JObject
+                    {
+                        ["attributes"] = new JObject { ["type"] = "Account", ["url"] = "/services/data/v28.0/sobjects/account/" + match.Groups[1].Value },
+                        ["Account_Info__c"] = new JObject(new JProperty("Id", match.Groups[1].Value), account.Properties()),
+                        ["Contact_Info__c"] = contact
+                    });
+                }
+                else if (method == "POST" && path == "query")
+                {
+                    JObject query = JObject.Parse(body);
+                    string conditions = Regex.Match((string)query["queryString"], "^select (.*) from $").Groups[1].Value;
+                    string[] fields = ((string)query["fields"]).Split(new[] { ", " }, StringSplitOptions.RemoveEmptyEntries);
+                    var found = new JArray();
+                    foreach (JProperty row in ((JObject)records[((string)query["params"]).ToLower()] ?? new JObject()).Properties())
+                    {
+                        bool all = Regex.Split(conditions, " and ").All(condition =>
+                        {
+                            Match test = Regex.Match(condition, "^(\\w+) (= '(.*)'|!= null)$");
+                            string value = (string)row.Value[test.Groups[1].Value];
+                            return test.Groups[3].Success ? value == Regex.Replace(test.Groups[3].Value, "\\\\(.)", "$1") : value != null;
+                        });
+                        if (all) found.Add(new JObject(new JProperty("Id", row.Name), fields.Select(f => new JProperty(f, row.Value[f]))));
+                    }
+                    Reply(context, 200, new JObject { ["totalSize"] = found.Count, ["done"] = true, ["records"] = found });
+                }
+                else if (method == "POST" && (match = Regex.Match(path, "^sobjects(?:/([^/]*))?$")).Success)
+                {
+                    JObject values = JObject.Parse(body);
+                    string type = match.Groups[1].Value.ToLower();
+                    if (type == "")
+                    {
+                        // an update: an account by its Id, or a contact by its Last_Name
+                        string id = (string)values["Id"];
+                        type = id != null ? "account" : "contact";
+                        id = id ?? ((JObject)records["contact"]).Properties().Where(p => (string)p.Value["Last_Name"] == (string)values["Last_Name"]).Select(p => p.Name).FirstOrDefault();
+                        var record = id == null ? null : (JObject)records[type][id];
+                        if (record == null)
+                        {
+                            Reply(context, 404, new JObject { ["error"] = "no " + type });
+                            return;
+                        }
+                        foreach (JProperty value in values.Properties().Where(p => p.Name != "Id")) record[value.Name] = value.Value;
+                        Reply(context, 200, new JObject(new JProperty("Id", id), record.Properties()));
+                        return;
+                    }
+                    if (records[type] == null) records[type] = new JObject();
+                    string newId = type.Substring(0, 3) + (++nextId).ToString("000");
+                    records[type][newId] = values;
+                    Reply(context, 200, new JObject { ["id"] = newId, ["success"] = true });
+                }
+                else
+                {
+                    Reply(context, 404, new JObject { ["error"] = "no route " + method + " " + path });
+                }
+            }
+        }
+
         private IEnumerable<JToken> Services(string tenant)
         {
-            return settings["tenants"][tenant] ?? new JArray();
+            return settings["dortarix"]["tenants"][tenant] ?? new JArray();
         }
 
         public void Dispose()

@@ -4,9 +4,9 @@ Imports System.Net.Sockets
 Imports Newtonsoft.Json.Linq
 
 ''' <summary>
-''' PluginDortarix against the REST stand-in (stubs/RestStandIn) on 127.0.0.1.
+''' The REST plug-ins against the stand-in (stubs/RestStandIn) on 127.0.0.1.
 ''' </summary>
-Public Class PluginDortarixTests
+Public Class RestPluginTests
     Implements IDisposable
 
     Private ReadOnly Server As RestStandIn.Server
@@ -61,6 +61,52 @@ Public Class PluginDortarixTests
         Info.Token = "expired"
         Record.PK_value = "101"
         Assert.Equal("The access token expired", Plugin.Select_A_Record(Info, Record, String.Empty).ErrorCode)
+    End Sub
+
+    <Fact>
+    Public Sub IcrReadsSearchesUpdatesAndAddsRecords()
+        Dim Plugin As New PluginICR
+        Dim Info = Plugin.InitCX(New PluginICR.CX_DESCRIPTION("icr-user", "icr-pwd", Server.BaseUri & "/", String.Empty))
+        Assert.True(Info.ErrorCode = String.Empty, Info.ErrorMessage)
+        Dim Schema = Plugin.GetDBSchematic(Info)
+        Assert.Contains("""name"":""Rating"", ""spec.States"":"" tinyint(0,1,2)""", Schema.JsonContent)
+
+        Dim Account As New CX_REQUEST With {.Table = "account", .PK_value = "001A"}
+        Account.DB_Columns.Add(New COLUMN_DESCRI("Rating", """2"""))
+        Dim Updated = Plugin.Update_A_Record(Info, Account)
+        Assert.True(Updated.ErrorCode = String.Empty, Updated.ErrorMessage)
+        Assert.Contains("""Rating"":""2""", Updated.JsonContent)
+        Dim Read = JObject.Parse(Plugin.Select_A_Record(Info, Account).JsonContent)
+        Assert.Equal("2", CStr(Read("Rating")))
+        Assert.Equal("Jane", CStr(Read("First_Name")))
+
+        Dim Contact As New CX_REQUEST With {.Table = "contact"}
+        Contact.DB_Columns.Add(New COLUMN_DESCRI("First_Name", "Max"))
+        Dim Created = Plugin.Update_A_Record(Info, Contact)
+        Assert.Equal("S37", Created.ErrorCode)
+        Dim Found = JObject.Parse(Plugin.Search_Query(Info, "contact", "[{""name"":""First_Name"",""value"":""Max""},{""name"":""Last_Name"",""value"":""""}]").JsonContent)
+        Assert.Equal(Created.JsonContent, CStr(Found("records").Single()("Id")))
+
+        Dim Customer = Plugin.AddCustomer(Info, "Smith", "Ann", "CAMP-1")
+        Assert.True(Customer.ErrorCode = String.Empty, Customer.ErrorMessage)
+        Assert.Equal("S34", Plugin.Update_A_Record(Info, New CX_REQUEST With {.Table = "account"}).ErrorCode)
+        Assert.Equal("S02", Plugin.InitCX(New PluginICR.CX_DESCRIPTION("icr-user", "wrong", Server.BaseUri & "/", String.Empty)).ErrorCode)
+    End Sub
+
+    <Fact>
+    Public Sub NixxisDescribesAndReadsRecords()
+        Dim Plugin As New PluginNIXXIS
+        Dim Info = Plugin.InitCX(New PluginNIXXIS.CX_DESCRIPTION("nx-user", "nx-pwd", Server.BaseUri & "/"))
+        Assert.True(Info.ErrorCode = String.Empty, Info.ErrorMessage)
+        Assert.Equal(1, Info.Tables)
+        Dim Schema = JObject.Parse(Plugin.GetDBSchematic(Info).JsonContent)
+        Assert.Equal({"LoginName", "FullName"}, Schema("Tables").Select(Function(c) CStr(c("COLUMN_NAME"))).ToArray())
+
+        Dim Record As New CX_REQUEST With {.Table = "Nx_Users", .PK_value = "jdoe"}
+        Assert.Equal("John Doe", CStr(JObject.Parse(Plugin.Select_A_Record(Info, Record).JsonContent)("FullName")))
+        Assert.Equal("0404", Plugin.Select_A_Record(Info, New CX_REQUEST With {.Table = "Nx_Users"}).ErrorCode)
+        ' the search is built from hidden strings, which are not in this repository
+        Assert.Equal("3600", Plugin.Search_Query(Info, "Nx_Users", "[{""Field"":""FullName"",""Value"":""John""}]").ErrorCode)
     End Sub
 
 End Class
