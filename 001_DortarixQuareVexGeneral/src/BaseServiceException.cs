@@ -1,6 +1,5 @@
 using System;
 using System.Runtime.Serialization;
-using Dortarix.Tools.Logging;
 
 namespace Dortarix.QuareVex.General
 {

@@ -9,11 +9,9 @@ namespace Dortarix.QuareVex.General
     using System.Runtime.Remoting;
     using System.Runtime.Serialization.Formatters.Binary;
     using Dortarix.Tools;
-    using Dortarix.QuareVex.General.Redundancy;
     using Dortarix.QuareVex.General.Serialization;
+    using Dortarix.QuareVex.General.Remoting;
     using System.Runtime.Remoting.Channels;
-    using OneSocket = Dortarix.QuareVex.General.OneSocket;
-    using Remoting = Dortarix.QuareVex.General.Remoting;
 
     [Serializable]
     public class QueryCacheResult

@@ -1,4 +1,3 @@
-using Dortarix.QuareVex.General.Data.Entity;
 using Dortarix.QuareVex.General.Serialization;
 
 namespace Dortarix.QuareVex.General

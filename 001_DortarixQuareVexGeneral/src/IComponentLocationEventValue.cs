@@ -1,5 +1,5 @@
 using System.Collections.Generic;
-using Dortarix.QuareVex.General.Event;
+using static Dortarix.QuareVex.General.Event;
 
 namespace Dortarix.QuareVex.General
 {

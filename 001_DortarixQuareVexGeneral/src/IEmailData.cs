@@ -1,5 +1,4 @@
 using System;
-using Dortarix.QuareVex.General.Data.Entity;
 
 namespace Dortarix.QuareVex.General
 {

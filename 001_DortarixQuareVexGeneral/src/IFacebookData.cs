@@ -1,4 +1,3 @@
-using Dortarix.QuareVex.General.Data.Entity;
 
 namespace Dortarix.QuareVex.General
 {

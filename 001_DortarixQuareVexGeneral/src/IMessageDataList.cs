@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 
 using Dortarix.QuareVex.General;
-using Dortarix.QuareVex.SetupObjects;
 
 namespace Dortarix.QuareVex.General
 {

@@ -1,5 +1,5 @@
 using Dortarix.QuareVex.General;
-using Dortarix.QuareVex.General.Event;
+using static Dortarix.QuareVex.General.Event;
 
 namespace Dortarix.QuareVex.General
 {

@@ -1,13 +1,13 @@
 using System.Net.Sockets;
 using System.Timers;
 using Dortarix.Tools;
-using Dortarix.QuareVex.General.Shared;
-using Dortarix.Tools.Logger;
 using Dortarix.QuareVex.General.Remoting;
 using Dortarix.QuareVex.General.OneSocket;
 
 namespace Dortarix.QuareVex.General
 {
+    // A second NodeOperationType; the one in INodeInfo.cs is built (README).
+#if false
     /// <summary>
     /// Kind of change made to a node: added, removed or updated.
     /// </summary>
@@ -17,6 +17,7 @@ namespace Dortarix.QuareVex.General
         Removed,
         Updated
     }
+#endif
 
     public delegate void NotifierServiceEventHandler(object sender, NotifierServiceEventArgs e);
     /// <summary>

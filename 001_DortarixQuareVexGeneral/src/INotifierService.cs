@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 
 using Dortarix.QuareVex.General;
-using Dortarix.QuareVex.General.Event;
+using static Dortarix.QuareVex.General.Event;
 using Dortarix.Tools;
 
 namespace Dortarix.QuareVex.General

@@ -4,7 +4,6 @@ using System.Xml.Serialization;
 
 using Dortarix.QuareVex.General;
 using Dortarix.QuareVex.General.Remoting;
-using Dortarix.QuareVex.SetupObjects;
 
 using Dortarix.Tools;
 

@@ -2,7 +2,6 @@ using System;
 using System.Net;
 using System.Collections.Generic;
 
-using Dortarix.Cti;
 using Dortarix.QuareVex.General;
 using Dortarix.QuareVex.General.BroadcastMessage;
 using Dortarix.QuareVex.General.Remoting;

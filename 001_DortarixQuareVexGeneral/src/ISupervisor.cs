@@ -3,8 +3,6 @@ using System.Runtime.Remoting.Lifetime;
 
 using Dortarix.QuareVex.General;
 using Dortarix.QuareVex.General.Remoting;
-using Dortarix.QuareVex.General.Logger;
-using Dortarix.Tools.Logger;
 
 namespace Dortarix.QuareVex.General
 {

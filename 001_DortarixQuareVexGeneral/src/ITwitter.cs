@@ -1,6 +1,5 @@
 using System;
 
-using Dortarix.Tools.Logger;
 using Dortarix.QuareVex.General;
 
 namespace Dortarix.QuareVex.General

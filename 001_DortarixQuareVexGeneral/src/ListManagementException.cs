@@ -1,7 +1,6 @@
 using System;
 using System.Text;
 using System.Runtime.Serialization;
-using Dortarix.Tools.Logging;
 
 namespace Dortarix.QuareVex.General
 {

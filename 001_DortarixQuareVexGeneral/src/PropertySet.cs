@@ -5,7 +5,6 @@ using System.Linq;
 using System.Text;
 using System.Web;
 using System.Xml.XPath;
-using Microsoft.ApplicationBlocks.Data;
 namespace Dortarix.QuareVex.General
 {
     /// <summary>

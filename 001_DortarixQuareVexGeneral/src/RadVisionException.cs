@@ -2,7 +2,6 @@ using System;
 using System.Runtime.Serialization;
 using System.Text;
 using Dortarix.Tools;
-using Dortarix.Tools.Logging;
 
 namespace Dortarix.QuareVex.General
 {

@@ -1,5 +1,4 @@
 using Dortarix.Tools;
-using Dortarix.Tools.Logger;
 using Dortarix.QuareVex.General.Remoting;
 using Dortarix.QuareVex.General.OneSocket;
 

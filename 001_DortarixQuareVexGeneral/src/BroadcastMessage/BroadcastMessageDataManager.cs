@@ -1,5 +1,3 @@
-using Dortarix.Tools.Shared;
-using Dortarix.Tools.Logger;
 using Dortarix.Tools;
 
 namespace Dortarix.QuareVex.General.BroadcastMessage

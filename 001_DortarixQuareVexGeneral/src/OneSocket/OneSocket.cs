@@ -105,7 +105,7 @@ namespace Dortarix.QuareVex.General.OneSocket
                 writeAll = value;
                 // Each new handler receives one line naming the protocol. ProtocolNameStr is null
                 // until the protocol is initialized.
-                writeAll(Trace.Level.Information, "OneSocket ", ProtocolNameStr);
+                writeAll(Dortarix.Tools.Trace.Level.Information, "OneSocket ", ProtocolNameStr);
             }
         }
 
@@ -114,7 +114,7 @@ namespace Dortarix.QuareVex.General.OneSocket
         /// </summary>
         /// <param name="level">Level of the entry</param>
         /// <param name="toWrite">Parts of the entry</param>
-        public delegate void WriteAllDelegate(Trace.Level level, params string[] toWrite);
+        public delegate void WriteAllDelegate(Dortarix.Tools.Trace.Level level, params string[] toWrite);
 
         /// <summary>
         /// Returns the system health
@@ -190,7 +190,7 @@ namespace Dortarix.QuareVex.General.OneSocket
                         // WriteAll can reach WriteToEventViewer again through WriteAllDefault. The
                         // cache is filled before this call and the lock is re-entrant, so the
                         // nested read returns the cached value instead of recursing.
-                        WriteAll(Trace.Level.Information, "OneSocket - WriteToEventViewer = ", WriteToEventViewerCached.Value.ToString());
+                        WriteAll(Dortarix.Tools.Trace.Level.Information, "OneSocket - WriteToEventViewer = ", WriteToEventViewerCached.Value.ToString());
                     }
                     return WriteToEventViewerCached.Value;
                 }
@@ -246,7 +246,7 @@ namespace Dortarix.QuareVex.General.OneSocket
                             }
                         }
 
-                        WriteAll(Trace.Level.Information, "OneSocket - NetworkBufferSize = ", NetworkBufferSizeCached.Value.ToString());
+                        WriteAll(Dortarix.Tools.Trace.Level.Information, "OneSocket - NetworkBufferSize = ", NetworkBufferSizeCached.Value.ToString());
                     }
 
                     return NetworkBufferSizeCached.Value;
@@ -375,7 +375,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             {
                 // Ping opens the connection now, so a peer that cannot be reached shows up at
                 // configuration time rather than on the first message.
-                OneSocketSender sender = OneSocketSender.Connect(entityType);
+                IOneSocketServerSender sender = OneSocketSender.Connect(entityType);
                 sender.Ping();
             }
             return ConnectionIdentifier;
@@ -539,7 +539,7 @@ namespace Dortarix.QuareVex.General.OneSocket
                 }
                 else
                 {
-                    WriteAll(Trace.Level.Debug, "ConfigureListener: Will not listen on IPv4 because an invalid URI was supplied.");
+                    WriteAll(Dortarix.Tools.Trace.Level.Debug, "ConfigureListener: Will not listen on IPv4 because an invalid URI was supplied.");
                 }
             }
 
@@ -579,7 +579,7 @@ namespace Dortarix.QuareVex.General.OneSocket
                 }
                 else
                 {
-                    WriteAll(Trace.Level.Debug, "ConfigureListener: Will not listen on IPv6 because an invalid URI was supplied.");
+                    WriteAll(Dortarix.Tools.Trace.Level.Debug, "ConfigureListener: Will not listen on IPv6 because an invalid URI was supplied.");
                 }
             }
             // Either end point may be null when its family is not enabled or has no URL.
@@ -708,7 +708,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             }
         }
 
-        private static void WriteAllDefault(Trace.Level level, params string[] toWrite)
+        private static void WriteAllDefault(Dortarix.Tools.Trace.Level level, params string[] toWrite)
         {
             // Unless event logging is enabled, the default handler discards every entry.
             if (WriteToEventViewer)
@@ -718,16 +718,16 @@ namespace Dortarix.QuareVex.General.OneSocket
                 switch (level)
                 {
                     // None and unknown levels write nothing. Debug is logged at Information level.
-                    case Trace.Level.None:
+                    case Dortarix.Tools.Trace.Level.None:
                         return;
-                    case Trace.Level.Error:
+                    case Dortarix.Tools.Trace.Level.Error:
                         entry_type = EventLogEntryType.Error;
                         break;
-                    case Trace.Level.Warning:
+                    case Dortarix.Tools.Trace.Level.Warning:
                         entry_type = EventLogEntryType.Warning;
                         break;
-                    case Trace.Level.Information:
-                    case Trace.Level.Debug:
+                    case Dortarix.Tools.Trace.Level.Information:
+                    case Dortarix.Tools.Trace.Level.Debug:
                         entry_type = EventLogEntryType.Information;
                         break;
                     default:
@@ -752,7 +752,7 @@ namespace Dortarix.QuareVex.General.OneSocket
         /// </summary>
         public static void Terminate()
         {
-            WriteAll(Trace.Level.Information, "OneSocket - Terminate");
+            WriteAll(Dortarix.Tools.Trace.Level.Information, "OneSocket - Terminate");
             // The listener stops before the senders, so no incoming message is handled while
             // senders are being torn down.
             OneSocketListener.Terminate();

@@ -15,10 +15,9 @@ using System.Reflection;
 using Dortarix.Tools.Trace;
 using Dortarix.Tools;
 using Dortarix.Tools.ExtensionMethods;
-using Dortarix.QuareVex.General.ThreadPool.WorkDispatcher;
+using static Dortarix.QuareVex.General.ThreadPool.WorkDispatcher;
 using LZ4;
 using System.Collections.Concurrent;
-using Trace = Dortarix.Tools.Trace.Trace;
 
 namespace Dortarix.QuareVex.General.OneSocket
 {

@@ -275,7 +275,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
             if (value == null)
             {
-                OneSocket.WriteAll(Trace.Level.Error, new string[] { "OneSocket - Connect destination ", destination.ToString(), " failed!" });
+                OneSocket.WriteAll(Dortarix.Tools.Trace.Level.Error, new string[] { "OneSocket - Connect destination ", destination.ToString(), " failed!" });
             }
 
             return value;
@@ -418,7 +418,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             }
             catch (Exception e)
             {
-                OneSocket.WriteAll(Trace.Level.Error, new string[] { e.ToString() });
+                OneSocket.WriteAll(Dortarix.Tools.Trace.Level.Error, new string[] { e.ToString() });
             }
         }
 
@@ -495,7 +495,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
         private static void CallBackTimeout(object state)
         {
-            OneSocket.WriteAll(Trace.Level.Debug, new string[] { "CallBackTimeout" });
+            OneSocket.WriteAll(Dortarix.Tools.Trace.Level.Debug, new string[] { "CallBackTimeout" });
             // The timer thread only queues the timeout callback through FireAndForget, so the user
             // callback does not run on the timer thread. FireAndForget must be set by Init before
             // any callback request can time out.

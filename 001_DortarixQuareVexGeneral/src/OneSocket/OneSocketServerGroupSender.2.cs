@@ -64,7 +64,7 @@ namespace Dortarix.QuareVex.General.OneSocket
                     {
                         if (!OneSocketSenders.ContainsKey(endPoint))
                         {
-                            OneSocket.WriteAll(Level.v4.High, new string[] { "Update EndPoint - Add ComponentID:", ToEntityType.ToString(), " endPoint:", endPoint == null ? "null" : endPoint.ToString() });
+                            OneSocket.WriteAll(Level.Info, new string[] { "Update EndPoint - Add ComponentID:", ToEntityType.ToString(), " endPoint:", endPoint == null ? "null" : endPoint.ToString() });
                             OneSocketServerSender sender;
                             if (twoWaySocket) sender = new OneSocketServerSenderListener(ToEntityType, endPoint, OneSocketSender.FireAndForget, OneSocket.ConnectionIdentifier);
                             else sender = new OneSocketServerSender(ToEntityType, endPoint, OneSocket.ConnectionIdentifier);
@@ -92,7 +92,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             foreach (var endpoint in keysRemoved)
             {
                 OneSocketServerSender r = null;
-                OneSocket.WriteAll(Level.v4.High, new string[] { "Update EndPoint - Remove endPoint:", endpoint.ToString() });
+                OneSocket.WriteAll(Level.Info, new string[] { "Update EndPoint - Remove endPoint:", endpoint.ToString() });
                 // The sender is taken out under the lock but disposed outside it, so a slow
                 // Dispose does not block other threads using OneSocketSenders.
                 lock (OneSocketSenders)

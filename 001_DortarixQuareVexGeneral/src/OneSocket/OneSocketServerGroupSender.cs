@@ -2,16 +2,10 @@ using System;
 using System.Net;
 using System.Net.Sockets;
 
-using Dortarix.QuareVex.General.Cache;
-using Dortarix.QuareVex.General.Logging;
-using Dortarix.QuareVex.General.OneSocket.Messages;
 using Dortarix.Tools;
-using Dortarix.Tools.Debug;
 
 using System.Threading;
 using System.Collections.Generic;
-using Dortarix.Tools.Diagnostic.ExceptionHandling.v1_0;
-using Dortarix.Tools.CloneableCollections;
 using Dortarix.Tools.ExtensionMethods;
 
 namespace Dortarix.QuareVex.General.OneSocket

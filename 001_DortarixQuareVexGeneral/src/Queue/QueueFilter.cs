@@ -1,4 +1,3 @@
-using Dortarix.QuareVex.General.Group;
 using System;
 using System.Collections.Generic;
 using System.Text;

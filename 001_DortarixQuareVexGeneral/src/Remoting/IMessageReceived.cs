@@ -1,6 +1,5 @@
 using System;
 using Dortarix.Tools;
-using Dortarix.Tools.Logger;
 using Dortarix.QuareVex.General;
 using Dortarix.QuareVex.General.Remoting;
 

@@ -10,11 +10,8 @@ using System.Runtime.Serialization.Formatters;
 using System.Runtime.Serialization.Formatters.Binary;
 using System.Text;
 
-using Dortarix.QuareVex.General.Logging;
 using Dortarix.QuareVex.General.OneSocket;
 using Dortarix.Tools;
-using Dortarix.Tools.Debug;
-using Dortarix.Tools.DebugExtensions;
 using Dortarix.Tools.ExtensionMethods;
 using Dortarix.Tools.Network;
 using System.Net.Sockets;

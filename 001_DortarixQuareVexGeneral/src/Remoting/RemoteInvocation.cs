@@ -1,6 +1,5 @@
 using System;
 
-using Dortarix.QuareVex.General.Logging;
 using Dortarix.QuareVex.General.OneSocket;
 using Dortarix.Tools;
 using Dortarix.Tools.ExtensionMethods;

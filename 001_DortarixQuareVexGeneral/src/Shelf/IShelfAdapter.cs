@@ -1,5 +1,4 @@
 using Dortarix.Tools;
-using Dortarix.Tools.Logger;
 
 namespace Dortarix.QuareVex.General.Shelf
 {

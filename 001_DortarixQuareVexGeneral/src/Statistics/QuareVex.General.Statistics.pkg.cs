@@ -5,18 +5,11 @@ using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.Net.Sockets;
 using Dortarix.Tools;
-using Dortarix.Tools.Security;
-using Dortarix.Tools.Logger;
 using Dortarix.Tools.DB;
-using Microsoft.ApplicationBlocks.Data;
 using System.Diagnostics.CodeAnalysis;
 
-using Dortarix.Tools.Properties;
 using Dortarix.QuareVex.General;
-using Dortarix.QuareVex.General.Exceptions;
 using Dortarix.QuareVex.General.Statistics.Serialization;
-using Dortarix.Tools.Tracing.DMP;
-using Dortarix.Tools.Tracing;
 using System.Linq;
 
 namespace Dortarix.QuareVex.General.Statistics
@@ -338,7 +331,14 @@ namespace Dortarix.QuareVex.General.Statistics
 
 		SiteID,
 
-		SkillID
+		SkillID,
+
+		// Spellings of the members above used by the legacy query classes
+		AfterSLAFlag = AfterSLA,
+		AlertingSecondsMax = MaxAlertingSeconds,
+		AlertingSecondsMin = MinAlertingSeconds,
+		QueryTimeWindow = TimeWindow,
+		ServiceTypeID = ServiceType
 	}
 
 	/// <summary>

@@ -102,12 +102,12 @@ namespace Dortarix.QuareVex.General.Throttling
             // here.
             if (this.TakeoverGate != null)
             {
-                TraceRequest(Level.Info, request, "HANDOVER");
+                TraceRequest(Level.Info, request, "HANDOVER", String.Empty);
                 this.TakeoverGate.ReleaseSemaphore(request);
                 return;
             }
 
-            TraceRequest(Level.Info, request, "RELEASE");
+            TraceRequest(Level.Info, request, "RELEASE", String.Empty);
 
             SaveExecutionTime(request);
 

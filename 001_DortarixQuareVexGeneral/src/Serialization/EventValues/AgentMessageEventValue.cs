@@ -1,5 +1,4 @@
 using System;
-using Dortarix.Tools.Localisation;
 
 namespace Dortarix.QuareVex.General.Serialization.EventValues
 {

@@ -1,4 +1,3 @@
-using Dortarix.QuareVex.General.CallControlLogic;
 using System;
 
 namespace Dortarix.QuareVex.General.Serialization.EventValues

@@ -1,5 +1,4 @@
 using System;
-using Dortarix.Tools.Localisation;
 
 namespace Dortarix.QuareVex.General.Serialization.EventValues
 {
@@ -83,79 +82,79 @@ namespace Dortarix.QuareVex.General.Serialization.EventValues
 			// Each test is (flag & value) == flag, so a flag that spans several bits shows only
 			// when all its bits are set.
 			string s = "(";
-			if (( NotificationStateAttribute.CONFERENCE & stateAttribute ) == NotificationStateAttribute.CONFERENCE)
+			if (( NotificationStateAttribute.Conference & stateAttribute ) == NotificationStateAttribute.Conference)
 			{
 				s += " Conference";
 			}
-			if (( NotificationStateAttribute.HOLD & stateAttribute ) == NotificationStateAttribute.HOLD)
+			if (( NotificationStateAttribute.Hold & stateAttribute ) == NotificationStateAttribute.Hold)
 			{
 				s += " Hold";
 			}
-			if (( NotificationStateAttribute.RING_BACK & stateAttribute ) == NotificationStateAttribute.RING_BACK)
+			if (( NotificationStateAttribute.RingBack & stateAttribute ) == NotificationStateAttribute.RingBack)
 			{
 				s += " RingBack";
 			}
-			if (( NotificationStateAttribute.TRANSFER & stateAttribute ) == NotificationStateAttribute.TRANSFER)
+			if (( NotificationStateAttribute.Transfer & stateAttribute ) == NotificationStateAttribute.Transfer)
 			{
 				s += " Transfer";
 			}
-			if (( NotificationStateAttribute.EXTENDING & stateAttribute ) == NotificationStateAttribute.EXTENDING)
+			if (( NotificationStateAttribute.Extending & stateAttribute ) == NotificationStateAttribute.Extending)
 			{
 				s += " Extending";
 			}
-			if (( NotificationStateAttribute.DISCONNECT & stateAttribute ) == NotificationStateAttribute.DISCONNECT)
+			if (( NotificationStateAttribute.Disconnect & stateAttribute ) == NotificationStateAttribute.Disconnect)
 			{
 				s += " Disconnect";
 			}
-			if (( NotificationStateAttribute.PARK & stateAttribute ) == NotificationStateAttribute.PARK)
+			if (( NotificationStateAttribute.Park & stateAttribute ) == NotificationStateAttribute.Park)
 			{
 				s += " Park";
 			}
-			if (( NotificationStateAttribute.LOCAL & stateAttribute ) == NotificationStateAttribute.LOCAL)
+			if (( NotificationStateAttribute.Local & stateAttribute ) == NotificationStateAttribute.Local)
 			{
 				s += " Local";
 			}
-			if (( NotificationStateAttribute.REMOTE & stateAttribute ) == NotificationStateAttribute.REMOTE)
+			if (( NotificationStateAttribute.Remote & stateAttribute ) == NotificationStateAttribute.Remote)
 			{
 				s += " Remote";
 			}
-			if (( NotificationStateAttribute.DESTROYED & stateAttribute ) == NotificationStateAttribute.DESTROYED)
+			if (( NotificationStateAttribute.Destroyed & stateAttribute ) == NotificationStateAttribute.Destroyed)
 			{
 				s += " Destroyed";
 			}
-			if (( NotificationStateAttribute.ALTERNATED & stateAttribute ) == NotificationStateAttribute.ALTERNATED)
+			if (( NotificationStateAttribute.Alternated & stateAttribute ) == NotificationStateAttribute.Alternated)
 			{
 				s += " Alternated";
 			}
-			if (( NotificationStateAttribute.TRANSFEROUT & stateAttribute ) == NotificationStateAttribute.TRANSFEROUT)
+			if (( NotificationStateAttribute.TransferOut & stateAttribute ) == NotificationStateAttribute.TransferOut)
 			{
 				s += " TransferOut";
 			}
-			if (( NotificationStateAttribute.HELP & stateAttribute ) == NotificationStateAttribute.HELP)
+			if (( NotificationStateAttribute.Help & stateAttribute ) == NotificationStateAttribute.Help)
 			{
 				s += " Help";
 			}
-			if (( NotificationStateAttribute.LISTENING & stateAttribute ) == NotificationStateAttribute.LISTENING)
+			if (( NotificationStateAttribute.Listening & stateAttribute ) == NotificationStateAttribute.Listening)
 			{
 				s += " Listening";
 			}
-			if (( NotificationStateAttribute.RECORDING & stateAttribute ) == NotificationStateAttribute.RECORDING)
+			if (( NotificationStateAttribute.Recording & stateAttribute ) == NotificationStateAttribute.Recording)
 			{
 				s += " Recording";
 			}
-			if (( NotificationStateAttribute.DOUBLEHOLD & stateAttribute ) == NotificationStateAttribute.DOUBLEHOLD)
+			if (( NotificationStateAttribute.DoubleHold & stateAttribute ) == NotificationStateAttribute.DoubleHold)
 			{
 				s += " DoubleHold";
 			}
-			if (( NotificationStateAttribute.SHELVED & stateAttribute ) == NotificationStateAttribute.SHELVED)
+			if (( NotificationStateAttribute.Shelved & stateAttribute ) == NotificationStateAttribute.Shelved)
 			{
 				s += " Shelved";
 			}
-			if (( NotificationStateAttribute.RECORDFAIL & stateAttribute ) == NotificationStateAttribute.RECORDFAIL)
+			if (( NotificationStateAttribute.RecordFail & stateAttribute ) == NotificationStateAttribute.RecordFail)
 			{
 				s += " RecordFail";
 			}
-			if (( NotificationStateAttribute.HOLDABANDONED & stateAttribute ) == NotificationStateAttribute.HOLDABANDONED)
+			if (( NotificationStateAttribute.HoldAbandoned & stateAttribute ) == NotificationStateAttribute.HoldAbandoned)
 			{
 				s += " HoldAbandoned";
 			}

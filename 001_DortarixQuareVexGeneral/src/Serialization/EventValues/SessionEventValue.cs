@@ -1,6 +1,5 @@
 using System;
 
-using Dortarix.QuareVex.General.Utils;
 using Dortarix.Tools;
 
 #pragma warning disable 1591

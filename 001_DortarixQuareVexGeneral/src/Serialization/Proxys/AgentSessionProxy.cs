@@ -3,12 +3,10 @@
 using System;
 
 using Dortarix.QuareVex.General.Stateless;
-using Dortarix.QuareVex.General.ToolsExtended;
 using System.Runtime.Serialization;
 using Dortarix.QuareVex.General.Serialization.Args;
 using Dortarix.QuareVex.General.Remoting;
 using System.Security.Permissions;
-using Dortarix.QuareVex.General.Tools.Trace;
 using System.Reflection;
 using Dortarix.QuareVex.General.Transfer;
 using Dortarix.QuareVex.General.Shelf;

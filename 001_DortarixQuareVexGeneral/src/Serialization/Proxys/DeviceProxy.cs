@@ -1,5 +1,4 @@
 using Dortarix.QuareVex.General.Remoting;
-using Dortarix.QuareVex.General.Serialization.Context;
 using Dortarix.QuareVex.General.Stateless;
 using System;
 using System.Collections;

@@ -3,6 +3,7 @@ using System.Reflection;
 using System.Runtime.Serialization;
 using Dortarix.QuareVex.General.Remoting;
 using Dortarix.QuareVex.General.Stateless;
+using Dortarix.Tools;
 
 namespace Dortarix.QuareVex.General.Serialization.Proxys
 {

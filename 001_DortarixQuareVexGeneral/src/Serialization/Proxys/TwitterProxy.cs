@@ -2,7 +2,6 @@ using System;
 using Dortarix.Tools;
 using System.Runtime.Serialization;
 using Dortarix.QuareVex.General.Remoting;
-using Dortarix.QuareVex.General.Log;
 using Dortarix.QuareVex.General.Stateless;
 
 namespace Dortarix.QuareVex.General.Serialization.Proxys

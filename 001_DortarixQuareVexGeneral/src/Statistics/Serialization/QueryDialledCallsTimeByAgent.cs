@@ -1,5 +1,4 @@
 using System;
-using Dortarix.Common.Global;
 
 namespace Dortarix.QuareVex.General.Statistics.Serialization
 {

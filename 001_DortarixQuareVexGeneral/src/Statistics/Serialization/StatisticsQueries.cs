@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 
-using Dortarix.Tools.Db;
 
 namespace Dortarix.QuareVex.General.Statistics.Serialization {
 	/// <summary>

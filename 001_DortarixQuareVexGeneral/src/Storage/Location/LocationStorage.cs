@@ -7,7 +7,6 @@ using System.Net;
 using Dortarix.Tools;
 using Dortarix.Tools.ExtensionMethods;
 using Dortarix.Tools.Remoting;
-using Dortarix.Tools.Threading;
 using Dortarix.Tools.Trace;
 using Dortarix.QuareVex.General;
 using Dortarix.QuareVex.General.Serialization.Proxys;

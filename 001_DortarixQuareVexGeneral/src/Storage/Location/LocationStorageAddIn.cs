@@ -5,16 +5,10 @@ using System.Threading;
 using System.Net;
 
 using Dortarix.Tools;
-using Dortarix.Tools.Logger;
-using Dortarix.Tools.Security;
 using Dortarix.Tools.DB;
 using Dortarix.QuareVex.General;
 using Microsoft.ApplicationBlocks.Data;
-using Dortarix.QuareVex.General.Exceptions;
-using Dortarix.Tools.Properties;
-using Dortarix.Tools.Configuration;
 
-using Dortarix.QuareVex.ScriptEngines;
 
 using System.Collections.Generic;
 

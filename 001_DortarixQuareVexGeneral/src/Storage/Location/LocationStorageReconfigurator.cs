@@ -1,8 +1,6 @@
 using System;
 
 using Dortarix.Tools;
-using Dortarix.Tools.Collections;
-using Dortarix.Tools.Database;
 using Dortarix.Tools.Remoting;
 using Dortarix.Tools.Trace;
 using Dortarix.Tools.ExtensionMethods;
@@ -15,7 +13,6 @@ using Dortarix.QuareVex.General.Storage.Location;
 using System.Runtime.Remoting.Lifetime;
 using System.Threading;
 
-using Trace = Dortarix.Tools.Trace.Trace;
 using Dortarix.QuareVex.General.Serialization.Proxys;
 using System.Runtime.CompilerServices;
 

@@ -3,10 +3,8 @@ using System.Threading;
 
 using Dortarix.Tools.DB;
 using Dortarix.Tools.Remoting;
-using Dortarix.Tools.Serializer;
 using Dortarix.Tools.Trace;
 
-using Dortarix.QuareVex.General.ErrHandle;
 using Dortarix.QuareVex.General.Remoting;
 
 namespace Dortarix.QuareVex.General.Storage.Location

@@ -1,4 +1,3 @@
-using Dortarix.Tools.Configuration;
 using Dortarix.Tools.DB;
 
 using System;

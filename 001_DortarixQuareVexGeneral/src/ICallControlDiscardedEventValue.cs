@@ -1,0 +1,9 @@
+namespace Dortarix.QuareVex.General
+{
+	/// <summary>
+	/// Marks the payload raised when a call is discarded; it adds nothing to the state-change data.
+	/// </summary>
+	public interface ICallControlDiscardedEventValue : ICallControlStateChangedEventValue
+	{
+	}
+}

@@ -1,0 +1,6 @@
+namespace Dortarix.QuareVex.General
+{
+    public enum SignallingTransport
+    {
+    }
+}
