@@ -1,0 +1,43 @@
+using System.Collections.Generic;
+using System.IO;
+using System.Runtime.Serialization.Formatters.Binary;
+using Dortarix.QuareVex.General.Statistics.DataProvider;
+using Xunit;
+
+namespace Dortarix.QuareVex.General.Tests
+{
+    public class StatisticsTests
+    {
+        private static T RoundTrip<T>(T value)
+        {
+            var formatter = new BinaryFormatter();
+            using (var stream = new MemoryStream())
+            {
+                formatter.Serialize(stream, value);
+                stream.Position = 0;
+                return (T)formatter.Deserialize(stream);
+            }
+        }
+
+        [Fact]
+        public void SDPDataTableKeepsItsRowsThroughBinaryFormatter()
+        {
+            var provider = new SkillStatisticalDataProvider { DataProviderIds = new List<int> { 7, 9 } };
+            Assert.True(provider.SetSDPVariable(SDPVariable.AgentsReadyCount, true));
+            Assert.True(provider.SetSDPVariable(SDPVariable.Name, true));
+            var table = (SDPDataTable)provider.SetToSDPDataTable();
+            table.DataTableRows[0][SDPVariable.AgentsReadyCount.ToString()] = 3;
+            table.DataTableRows[1][SDPVariable.Name.ToString()] = "Sales";
+
+            SDPDataTable copy = RoundTrip(table);
+
+            Assert.Equal(SDPDataTableType.SkillSDPDT, copy.DataTableType);
+            Assert.Equal(new List<SDPVariable> { SDPVariable.AgentsReadyCount, SDPVariable.Name }, copy.Columns);
+            Assert.Equal(2, copy.DataTableRows.Count);
+            Assert.Equal(7, copy.DataTableRows[0][copy.IDsColumnName]);
+            Assert.Equal(3, copy.DataTableRows[0][SDPVariable.AgentsReadyCount.ToString()]);
+            Assert.Equal("Sales", copy.DataTableRows[1][SDPVariable.Name.ToString()]);
+            Assert.Equal(typeof(int), copy.DataTable.Columns[SDPVariable.AgentsReadyCount.ToString()].DataType);
+        }
+    }
+}
