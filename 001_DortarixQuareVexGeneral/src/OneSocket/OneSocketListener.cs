@@ -140,7 +140,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
             if (IPv4EndPoint != null)
             {
-                listenerV4 = new TcpListener(IPAddress.Any, IPv4EndPoint.Port);
+                listenerV4 = new TcpListener(IPv4EndPoint);
                 Thread t = new Thread(ListenerHandler);
                 t.Start(listenerV4);
                 listenerThreads.Add(t);
@@ -148,7 +148,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
             if (IPv6EndPoint != null)
             {
-                listenerV6 = new TcpListener(IPAddress.IPv6Any, IPv6EndPoint.Port);
+                listenerV6 = new TcpListener(IPv6EndPoint);
                 Thread t = new Thread(ListenerHandler);
                 t.Start(listenerV6);
                 listenerThreads.Add(t);

@@ -589,9 +589,8 @@ namespace Dortarix.QuareVex.General.OneSocket
             _healthEPSource = OneSocketListener.EndPoint;
             if (_healthEPSource != null)
             {
-                // IPAddress.Address is an IPv4-only value, and it is stored because the IPEndPoint
-                // field is not serialized. This constructor throws for an IPv6 endpoint.
-                _healthEPSourceAddress = _healthEPSource.Address.Address;
+                // The address bytes are stored because the IPEndPoint field is not serialized.
+                _healthEPSourceAddress = _healthEPSource.Address.GetAddressBytes();
                 _healthEPSourcePort = _healthEPSource.Port;
             }
 
@@ -663,7 +662,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
         [NonSerialized]
         private IPEndPoint _healthEPSource;
-        private long _healthEPSourceAddress;
+        private byte[] _healthEPSourceAddress;
         private int _healthEPSourcePort;
 
         public IPEndPoint HealthEPSource
@@ -672,7 +671,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             {
                 if (_healthEPSource == null)
                 {
-                    _healthEPSource = new IPEndPoint(_healthEPSourceAddress, _healthEPSourcePort);
+                    _healthEPSource = new IPEndPoint(_healthEPSourceAddress == null ? IPAddress.Any : new IPAddress(_healthEPSourceAddress), _healthEPSourcePort);
                 }
                 return _healthEPSource;
             }
@@ -702,7 +701,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             _endPoint = endPoint;
             if (_endPoint != null)
             {
-                _endPointAddress = endPoint.Address.Address;
+                _endPointAddress = endPoint.Address.GetAddressBytes();
                 _endPointPort = endPoint.Port;
             }
             MethodName = methodName;
@@ -722,7 +721,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
         [NonSerialized]
         private IPEndPoint _endPoint;
-        private long _endPointAddress;
+        private byte[] _endPointAddress;
         private int _endPointPort;
 
         public IPEndPoint EndPoint
@@ -731,7 +730,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             {
                 if (_endPoint == null)
                 {
-                    _endPoint = new IPEndPoint(_endPointAddress, _endPointPort);
+                    _endPoint = new IPEndPoint(_endPointAddress == null ? IPAddress.Any : new IPAddress(_endPointAddress), _endPointPort);
                 }
                 return _endPoint;
             }
