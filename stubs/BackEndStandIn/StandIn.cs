@@ -7,6 +7,7 @@ using System.Runtime.Remoting;
 using System.Runtime.Remoting.Channels;
 using System.Runtime.Remoting.Channels.Tcp;
 using Dortarix.QuareVex.General.OneSocket;
+using Dortarix.QuareVex.General.ThreadPool;
 using Dortarix.QuareVex.General.Storage.Location;
 using Dortarix.Tools;
 using Dortarix.Tools.Remoting;
@@ -32,7 +33,9 @@ namespace BackEndStandIn
             Handler = new StatelessHandler(settings);
             HostingHelper.SetSystemContext();
             var locationStorage = new LocationStorage(settings.ServedComponents[0], baseService);
-            OneSocket.Configure((EntityType)settings.ServedComponents[0], locationStorage, AsyncHelper.FireAndForget);
+            // the servers' own process-wide pool, sized for a stand-in
+            WorkDispatcher.InitWorkDispatcher(20, 10, 200, 500, 5);
+            OneSocket.Configure((EntityType)settings.ServedComponents[0], locationStorage, WorkDispatcher.FireAndForget);
             var handlers = new Dictionary<EntityType, object>();
             foreach (int id in settings.ServedComponents)
             {
@@ -44,6 +47,7 @@ namespace BackEndStandIn
         public void Stop()
         {
             OneSocket.Terminate();
+            WorkDispatcher.TerminateWorkDispatcher();
             RemotingServices.Disconnect(baseService);
             ChannelServices.UnregisterChannel(channel);
         }

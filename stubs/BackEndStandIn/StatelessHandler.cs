@@ -6,10 +6,12 @@ using System.Collections.Generic;
 using Dortarix.QuareVex.General;
 using Dortarix.QuareVex.General.Remoting;
 using Dortarix.QuareVex.General.Stateless;
+using Dortarix.QuareVex.General.Statistics;
+using Dortarix.QuareVex.General.Statistics.DataProvider;
 
 namespace BackEndStandIn
 {
-    public class StatelessHandler : IServiceDataStateless, IDataBagStateless, ISupervisorStateless
+    public class StatelessHandler : IServiceDataStateless, IDataBagStateless, ISupervisorStateless, IStatisticsService
     {
         private readonly Settings settings;
         private readonly ConcurrentDictionary<int, ConcurrentDictionary<object, object>> dataBags = new ConcurrentDictionary<int, ConcurrentDictionary<object, object>>();
@@ -104,6 +106,34 @@ namespace BackEndStandIn
                 cb.CallBackFunction(supervisorID, state, result, true);
             }
         }
+
+        #endregion
+    
+
+        #region IStatisticsService
+
+        /// <summary>
+        /// Answers with the provider's table: one row for each id asked, a column for each
+        /// variable asked, no figures.
+        /// </summary>
+        public ISDPDataTable RunStatisticalDataProvider(StatisticalDataProvider dataProvider)
+        {
+            return dataProvider.SetToSDPDataTable();
+        }
+
+        private const string Legacy = "The legacy statistics queries are not served by the stand-in.";
+
+        [Obsolete(Legacy)] IStatisticsQueue IStatisticsService.GetQueueInfo(int agentID) { throw new NotSupportedException(Legacy); }
+        [Obsolete(Legacy)] IStatisticsAgentTeamTodayInteractionAverages IStatisticsService.AgentTeamTodayInteractionAverages(int agentID) { throw new NotSupportedException(Legacy); }
+        [Obsolete(Legacy)] IStatisticsAgentCalls IStatisticsService.AgentCalls(int agentID) { throw new NotSupportedException(Legacy); }
+        [Obsolete(Legacy)] IStatisticsPredictive IStatisticsService.GetPredictiveStatistics(int serviceID) { throw new NotSupportedException(Legacy); }
+        [Obsolete(Legacy)] IStatisticsMonitor IStatisticsService.GetMonitorStatistics(int serviceID) { throw new NotSupportedException(Legacy); }
+        [Obsolete(Legacy)] IStatisticsRouter IStatisticsService.GetRouterStatistics(int serviceID) { throw new NotSupportedException(Legacy); }
+        [Obsolete(Legacy)] IStatisticsPredictiveSupervisor IStatisticsService.GetSupervisorPredictiveStatistics(int serviceID) { throw new NotSupportedException(Legacy); }
+        [Obsolete(Legacy)] IStatisticsOneAdmin IStatisticsService.GetOneAdminStatistics() { throw new NotSupportedException(Legacy); }
+        [Obsolete(Legacy)] IStatisticsQueryList IStatisticsService.RunQuery(IStatisticsQueryList queryList) { throw new NotSupportedException(Legacy); }
+        [Obsolete(Legacy)] bool IStatisticsService.Reset() { throw new NotSupportedException(Legacy); }
+        [Obsolete(Legacy)] bool IStatisticsService.ResetInstance() { throw new NotSupportedException(Legacy); }
 
         #endregion
     }

@@ -10,6 +10,7 @@ namespace Dortarix.QuareVex.General.Stateless
 	public interface IAgentStateless
 	{
 		IAgentCanDo GetCanDo(int agentID);
+		bool CanDoCreateNewEmail(int agentID);
 
 		IAgentData GetAgentData(int agentID);
 
@@ -34,8 +35,9 @@ namespace Dortarix.QuareVex.General.Stateless
 		void Logout(int agentID, bool bForced);
 
 		void Logout(int agentID, bool bForced, string machineName);
+		void Logout(int agentID, bool bForced, WorkForceSchedule automaticSchedule);
 
-		void Logout(int agentID, string password, bool bForced);
+		bool Logout(int agentID, string password, bool bForced);
 
 		Dortarix.Tools.DB.PasswordPolicies.PasswordPolicies ChangePassword(int agentID, string oldPassword, string newPassword);
 
@@ -72,6 +74,7 @@ namespace Dortarix.QuareVex.General.Stateless
 		void SetReadyAll(int agentID, RemoteCallBackHandler cb, object state);
 
 		void SetNotReadyAll(int agentID, RemoteCallBackHandler cb, object state, IServiceNotReadyReason reason);
+		void SetNotReadyAll(int agentID, RemoteCallBackHandler cb, object state, IServiceNotReadyReason reason, int secondsLeft, WorkForceSchedule automaticSchedule);
 
 		IServiceList GetReadyServices(int agentID);
 
@@ -109,6 +112,7 @@ namespace Dortarix.QuareVex.General.Stateless
 		void ChangeShelf(int agentID, RemoteCallBackHandler cb, object state, int sessionID, Shelf.ShelfInfo shelfParameters);
 
 		void UnShelve(int agentID, RemoteCallBackHandler cb, object state, int sessionID);
+		void UnShelve(int agentID, RemoteCallBackHandler cb, object state, int sessionID, int supervisorID);
 
 		void Enqueue(int agentID, RemoteCallBackHandler cb, object state, int sessionID, IQueueContext context);
 

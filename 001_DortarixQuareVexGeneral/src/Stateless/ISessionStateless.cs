@@ -29,6 +29,7 @@ namespace Dortarix.QuareVex.General.Stateless
 		string GetToDisplayName(int sessionID);
 
 		ContactIdentifier GetContactID(int sessionID);
+		int GetCallSiteID(int sessionID);
 
 		void SetContactID(int sessionID, ContactIdentifier contact);
 
@@ -55,6 +56,7 @@ namespace Dortarix.QuareVex.General.Stateless
 		void AssignService(int sessionID, RemoteCallBackHandler cb, object state, IService service, string SNI);
 
 		void Deliver(int sessionID, RemoteCallBackHandler cb, object state, IAgent agent, bool noEarlyMedia);
+		void Deliver(int sessionID, RemoteCallBackHandler cb, object state, IAgent agent, bool noEarlyMedia, bool directCall);
 
 		void Speak(
 			int sessionID, 

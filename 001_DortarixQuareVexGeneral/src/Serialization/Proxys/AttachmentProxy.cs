@@ -24,14 +24,14 @@ namespace Dortarix.QuareVex.General.Serialization.Proxys
 
         #region constructors
         /// <summary>
-        /// The base receives the interaction leg ID as the proxy ID and the parent proxy. That
-        /// parent is later cast to IEmail for every request, so it must implement IEmail.
+        /// The base receives the interaction leg ID as the proxy ID and the e-mail the attachment
+        /// belongs to, which every request hands to the server.
         /// </summary>
         public AttachmentProxy(int interactionId, int interactionLegId, string contentId, string fileName, string contentType, long length, 
             bool isInline,
-            IAttachment attachmentProxy, int componentID)
+            IEmail emailProxy, int componentID)
             : 
-            base(interactionLegId, componentID, attachmentProxy)
+            base(interactionLegId, componentID, emailProxy)
         {
             this.interactionId = interactionId;
             this.contentId = contentId;

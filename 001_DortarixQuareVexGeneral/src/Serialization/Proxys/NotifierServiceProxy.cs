@@ -23,9 +23,7 @@ namespace Dortarix.QuareVex.General.Serialization.Proxys
 
         public void RegisterEntityAsync(AsyncCallback cb, EntityID entityID, List<NotifierServiceEventHandlerContext> notifierServiceEventHandlerContextList)
         {
-            // The callback is sent last, after the entity and handler list, so argument order
-            // differs from the interface signature.
-            AsyncRequest(System.Reflection.MethodBase.GetCurrentMethod().Name, entityID, notifierServiceEventHandlerContextList, cb);
+            AsyncRequest(System.Reflection.MethodBase.GetCurrentMethod().Name, cb, entityID, notifierServiceEventHandlerContextList);
         }
 
         /// <summary>

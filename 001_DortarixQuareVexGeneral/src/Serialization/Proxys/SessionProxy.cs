@@ -154,9 +154,7 @@ namespace Dortarix.QuareVex.General.Serialization.Proxys
         }
         public int CallSiteID
         {
-           // Sends the same "GetContactID" request as Contact but casts the reply to int, so this
-           // throws if the server answers with a ContactIdentifier or null.
-           get { return (int)SyncRequest("GetContactID", ID); }
+           get { return (int)SyncRequest("GetCallSiteID", ID); }
         }
         public InteractionMediaType RequestedMediaType
         {

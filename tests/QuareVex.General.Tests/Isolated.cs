@@ -1,0 +1,89 @@
+using System;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Reflection;
+
+namespace Dortarix.QuareVex.General.Tests
+{
+    /// <summary>
+    /// An application domain standing for one process: OneSocket keeps its configuration in
+    /// statics, so each server and client of a test runs in a domain of its own. Delegates
+    /// handed in must capture nothing; their arguments are passed explicitly.
+    /// </summary>
+    public sealed class Isolated : IDisposable
+    {
+        private readonly AppDomain domain;
+        private readonly Runner runner;
+
+        public Isolated(string name)
+        {
+            domain = AppDomain.CreateDomain(name, null, AppDomain.CurrentDomain.SetupInformation);
+            runner = (Runner)domain.CreateInstanceAndUnwrap(typeof(Runner).Assembly.FullName, typeof(Runner).FullName);
+        }
+
+        public TResult Run<TResult>(Func<TResult> f)
+        {
+            return (TResult)runner.Invoke(f, new object[0]);
+        }
+
+        public TResult Run<TArg, TResult>(Func<TArg, TResult> f, TArg arg)
+        {
+            return (TResult)runner.Invoke(f, new object[] { arg });
+        }
+
+        public void Dispose()
+        {
+            try
+            {
+                AppDomain.Unload(domain);
+            }
+            catch (CannotUnloadAppDomainException)
+            {
+            }
+        }
+
+        public static int FreePort()
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            int port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            return port;
+        }
+
+        /// <summary>
+        /// A settings file for the back-end stand-in; the client component 2005 listens on
+        /// clientPort.
+        /// </summary>
+        public static string StandInSettings(int remotingPort, int oneSocketPort, int clientPort)
+        {
+            string path = Path.Combine(Path.GetTempPath(), "standin-" + Guid.NewGuid().ToString("N") + ".json");
+            File.WriteAllText(path, "{ \"remotingPort\": " + remotingPort + ", \"oneSocketPort\": " + oneSocketPort +
+                ", \"servedComponents\": [ 1005, 2006, 2009 ], \"clientComponents\": { \"2005\": " + clientPort + " }," +
+                " \"connections\": { \"SystemConnection\": \"Data Source=127.0.0.1;Initial Catalog=System\" }," +
+                " \"services\": { \"12\": { \"ServiceName\": \"Sales\", \"WrapUpTimeOut\": 30 } }, \"supervisors\": [ 7 ] }");
+            return path;
+        }
+    }
+
+    public class Runner : MarshalByRefObject
+    {
+        public object Invoke(Delegate f, object[] args)
+        {
+            try
+            {
+                return f.DynamicInvoke(args);
+            }
+            catch (TargetInvocationException e)
+            {
+                throw e.InnerException;
+            }
+        }
+
+        public override object InitializeLifetimeService()
+        {
+            return null;
+        }
+    }
+}
