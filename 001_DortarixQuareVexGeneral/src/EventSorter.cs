@@ -532,7 +532,10 @@ namespace Dortarix.QuareVex.General
 								  " but received ", "SN:", e.SequenceNumber.ToString(), ".");
 					}
 					else if (e.SequenceNumber == 1
-						|| (_firstExpectedEventType != null && _firstExpectedEventType.Contains(e.EventType))) {
+						|| (_firstExpectedEventType != null && _firstExpectedEventType.Contains(e.EventType))
+						// With no first event type, an event above 3 starts the sequence, after the
+						// ones held below it.
+						|| (_firstExpectedEventType == null && e.SequenceNumber > 3)) {
 						// This is the first event that enters this sequencer.
 						Trace(Dortarix.Tools.Trace.Level.VERBOSE,
 							  "[EventSorter] First expected event type received (", "EVT:", e.EventType.ToString(), ").");
@@ -565,13 +568,6 @@ namespace Dortarix.QuareVex.General
 						else {
 							AddOutOfOrderEvent(sender, e);
 						}
-					}
-					else if (_firstExpectedEventType == null && e.SequenceNumber > 3)
-					{
-						// This is not the first event, but the event types can be anything, lets consider it the first.
-						Trace(Dortarix.Tools.Trace.Level.VERBOSE, "[EventSorter] No event type was specified so this is now the first (",
-						"EVT:", e.EventType.ToString(), "). SN:" + e.SequenceNumber);
-						pendingNotifications.Add(new PendingNotification(sender, e));
 					}
 					else {
 						// Sorter event found.

@@ -14,19 +14,19 @@ namespace BackEndStandIn
 {
     public class BaseService : MarshalForeverBase, IBaseService
     {
-        private readonly Settings settings;
+        public readonly Settings Settings;
         private readonly Hashtable components = new Hashtable();
 
         public BaseService(Settings settings)
         {
-            this.settings = settings;
-            foreach (int id in settings.ServedComponents)
+            Settings = settings;
+            foreach (int id in Settings.ServedComponents)
             {
-                components[id] = new StandInComponent(id, settings.Url(settings.OneSocketPort));
+                components[id] = new StandInComponent(id, Settings.Url(settings.OneSocketPort));
             }
-            foreach (var client in settings.ClientComponents)
+            foreach (var client in Settings.ClientComponents)
             {
-                components[client.Key] = new StandInComponent(client.Key, settings.Url(client.Value));
+                components[client.Key] = new StandInComponent(client.Key, Settings.Url(client.Value));
             }
         }
 
@@ -38,7 +38,7 @@ namespace BackEndStandIn
         private string Connection(string name)
         {
             string value;
-            if (!settings.Connections.TryGetValue(name, out value))
+            if (!Settings.Connections.TryGetValue(name, out value))
             {
                 throw Refused();
             }
@@ -83,7 +83,7 @@ namespace BackEndStandIn
         public Dortarix.QuareVex.General.SystemState SystemState { get { throw Refused(); } }
         public System.Collections.ArrayList CompleteSystemState { get { throw Refused(); } }
         public System.Collections.ArrayList CompleteAppState { get { throw Refused(); } }
-        public Dortarix.QuareVex.General.IInstanceList Instances { get { throw Refused(); } }
+        public Dortarix.QuareVex.General.IInstanceList Instances { get { return new Dortarix.QuareVex.General.Serialization.InstanceList(); } }
         public Dortarix.QuareVex.General.IInstanceList InstancesEx { get { throw Refused(); } }
         public Dortarix.QuareVex.General.IInstanceList GetInstancesEx(bool readState) { throw Refused(); }
         public Dortarix.QuareVex.General.IInstance GetInstance(string instanceName) { throw Refused(); }
@@ -92,9 +92,27 @@ namespace BackEndStandIn
         public Dortarix.QuareVex.General.ConfigurationParametersDS GetSystemConfigurationParameters() { throw Refused(); }
         public Dortarix.QuareVex.General.ConfigurationParametersDS GetSystemSiteConfigurationParameters(int componentID, string physicalAddress) { throw Refused(); }
         public Dortarix.QuareVex.General.ConfigurationParametersDS GetSystemSiteConfigurationParametersByID(int componentID, int siteID) { throw Refused(); }
-        public Dortarix.Tools.Trace.TraceParameters GetProfileTraceParameters(long profileID) { throw Refused(); }
-        public string Report(string componentName) { throw Refused(); }
-        public void Dumping(string reportID, string componentName, char[] memory) { throw Refused(); }
+        public Dortarix.Tools.Trace.TraceParameters GetProfileTraceParameters(long profileID)
+        {
+            Dortarix.Tools.Trace.TraceParameters parameters;
+            if (!Settings.TraceProfiles.TryGetValue(profileID, out parameters))
+            {
+                throw Refused();
+            }
+            return parameters;
+        }
+        /// <summary>What TraceClient reports, by report id: component name and memory trace.</summary>
+        public readonly Dictionary<string, KeyValuePair<string, string>> Dumps = new Dictionary<string, KeyValuePair<string, string>>();
+
+        /// <summary>A new report id; the component then sends its memory trace under it.</summary>
+        public string Report(string componentName) { return Guid.NewGuid().ToString("N"); }
+        public void Dumping(string reportID, string componentName, char[] memory)
+        {
+            lock (Dumps)
+            {
+                Dumps[reportID] = new KeyValuePair<string, string>(componentName, new string(memory));
+            }
+        }
         public System.Collections.Generic.Dictionary<string, string> GetSystemPhysicalLocationConfigurationParameters(int componentPhysicallLocationID) { throw Refused(); }
         public System.Collections.Generic.List<Dortarix.QuareVex.General.StoragePath> GetSystemPhysicalLocationStorage(int componentPhysicalLocationID) { throw Refused(); }
         public Dortarix.QuareVex.General.StoragePath GetStoragePath(int storageID) { throw Refused(); }

@@ -18,6 +18,8 @@ namespace BackEndStandIn
         /// <summary>Service properties by service id.</summary>
         public Dictionary<int, Dictionary<string, object>> Services = new Dictionary<int, Dictionary<string, object>>();
         public List<int> Supervisors = new List<int>();
+        /// <summary>Trace parameters by profile (component) id.</summary>
+        public Dictionary<long, Dortarix.Tools.Trace.TraceParameters> TraceProfiles = new Dictionary<long, Dortarix.Tools.Trace.TraceParameters>();
 
         public static Settings Load(string path)
         {

@@ -23,6 +23,8 @@ namespace BackEndStandIn
 
         public StatelessHandler Handler { get; private set; }
 
+        public BaseService BaseService { get { return baseService; } }
+
         public void Start(string settingsPath)
         {
             Settings settings = Settings.Load(settingsPath);
@@ -41,6 +43,7 @@ namespace BackEndStandIn
             {
                 handlers[(EntityType)id] = Handler;
             }
+            handlers[EntityType.NotifierProcess] = new NotifierService();
             OneSocket.RegisterWellknowns(handlers);
         }
 
