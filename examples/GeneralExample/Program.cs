@@ -42,6 +42,25 @@ namespace GeneralExample
                     done.WaitOne(10000);
                 }
                 Console.WriteLine("supervisor 7 readiness: " + supervisor.ReadinessState);
+
+                // events of one sequence, sent out of order, delivered in order
+                var sorter = new EventSorter(new Entity(SubscriberType.NonRedundantObjectRef, null), null);
+                using (var all = new CountdownEvent(3))
+                {
+                    sorter.AddNotificationHandler((sender, e) =>
+                    {
+                        Console.WriteLine("delivered: event " + e.EventType + ", sequence number " + e.SequenceNumber + ", value " + e.EventValue);
+                        all.Signal();
+                    }, 500);
+                    sorter.RegisterEntity(locationStorage.NotifierService, TimeSpan.FromMinutes(1));
+                    foreach (int number in new[] { 3, 1, 2 })
+                    {
+                        Console.WriteLine("sent: sequence number " + number);
+                        locationStorage.NotifierService.SendNotification(new NotifierServiceEventArgs(500, "step " + number, (string)null, new Sequencer(1, number - 1)));
+                    }
+                    all.Wait(10000);
+                }
+                sorter.Dispose();
             }
             finally
             {
