@@ -297,9 +297,7 @@ namespace Dortarix.QuareVex.General.Throttling
         private IThrottlingGate GetUserGate(IRequest request)
         {
             var instanceManager = GetInstanceManager(request);
-            instanceManager?.GetUserFrontGate(request);
-
-            return null;
+            return instanceManager?.GetUserFrontGate(request);
         }
 
         private IThrottlingGate GetInstanceGate(IRequest request)

@@ -156,9 +156,9 @@ namespace Dortarix.QuareVex.General.Throttling
                 // 2; a limit of 0 gives 0 to avoid dividing by zero.
                 int numberOfTimeWindows = MaxRequestPerTimeWindow != 0 ? requestCount / MaxRequestPerTimeWindow : 0;
 
-                double currentWindowDuration = NextCleanupTime.TotalMilliseconds;
-
-                double result = IsGateOpen() ? 0 : currentWindowDuration + (numberOfTimeWindows * TimeWindow.TotalMilliseconds);
+                // The window is read only when the gate is closed: a gate with no window limit
+                // (TimeSpan.MinValue) is always open.
+                double result = IsGateOpen() ? 0 : NextCleanupTime.TotalMilliseconds + (numberOfTimeWindows * TimeWindow.TotalMilliseconds);
 
                 WriteAll(Level.Info, "ExpectedWaitingTime Result: " + result, " Count:", requestCount, " NumberOfTimeWindows: ", numberOfTimeWindows);
 
