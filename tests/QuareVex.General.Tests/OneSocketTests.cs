@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Net;
 using System.Threading;
 using BackEndStandIn;
@@ -159,6 +160,18 @@ namespace Dortarix.QuareVex.General.Tests
                 return (string)bag.GetData("customer");
             }));
             Assert.Equal("ReadyForHelp/ReadyForHelp", fixture.Client.Run(Node.SupervisorReadyThroughCallback));
+        }
+
+        [Fact]
+        public void TheStatisticsProxyGetsTheProvidersTableFromTheServer()
+        {
+            Assert.Equal("7,8 Name", fixture.Client.Run(() =>
+            {
+                var provider = new Statistics.DataProvider.TeamStatisticalDataProvider { DataProviderIds = new List<int> { 7, 8 } };
+                provider.SetSDPVariable(Statistics.DataProvider.SDPVariable.Name, true);
+                var table = new StatisticsServiceProxy().RunStatisticalDataProvider(provider);
+                return string.Join(",", table.DataTableRows.Cast<System.Data.DataRow>().Select(r => r[table.IDsColumnName])) + " " + string.Join(",", table.DataTable.Columns.Cast<System.Data.DataColumn>().Skip(1).Select(c => c.ColumnName));
+            }));
         }
 
         [Fact]

@@ -1,4 +1,6 @@
+using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.IO;
 using System.Runtime.Serialization.Formatters.Binary;
 using Dortarix.QuareVex.General.Statistics.DataProvider;
@@ -38,6 +40,33 @@ namespace Dortarix.QuareVex.General.Tests
             Assert.Equal(3, copy.DataTableRows[0][SDPVariable.AgentsReadyCount.ToString()]);
             Assert.Equal("Sales", copy.DataTableRows[1][SDPVariable.Name.ToString()]);
             Assert.Equal(typeof(int), copy.DataTable.Columns[SDPVariable.AgentsReadyCount.ToString()].DataType);
+        }
+    
+        [Fact]
+        public void EachDataProviderAcceptsExactlyItsOwnVariables()
+        {
+            var providers = typeof(StatisticalDataProvider).Assembly.GetTypes()
+                .Where(t => typeof(StatisticalDataProvider).IsAssignableFrom(t) && !t.IsAbstract && t.GetConstructor(Type.EmptyTypes) != null)
+                .Select(t => (StatisticalDataProvider)Activator.CreateInstance(t)).ToList();
+            Assert.True(providers.Count >= 10);
+            foreach (var provider in providers)
+            {
+                var valid = provider.GetValidVariables();
+                foreach (SDPVariable variable in Enum.GetValues(typeof(SDPVariable)))
+                {
+                    Assert.True(valid.ContainsKey(variable) == provider.SetSDPVariable(variable, true), provider.GetType().Name + " " + variable);
+                }
+            }
+        }
+
+        [Fact]
+        public void AVariableListIsRefusedWhenOneOfItsVariablesIs()
+        {
+            var provider = new SkillStatisticalDataProvider();
+            Assert.False(provider.SetSDPVariableList(new List<SDPVariable> { SDPVariable.AgentsReadyCount, SDPVariable.LoginTimeTotal, SDPVariable.Name }, true));
+            Assert.Equal(new[] { SDPVariable.AgentsReadyCount, SDPVariable.Name }, provider.GetDataProviderVariables().OrderBy(v => v).ToArray());
+            Assert.True(provider.SetSDPVariableList(new List<SDPVariable> { SDPVariable.Name }, false));
+            Assert.Equal(new[] { SDPVariable.AgentsReadyCount }, provider.GetDataProviderVariables().ToArray());
         }
     }
 }

@@ -185,7 +185,6 @@ namespace Dortarix.QuareVex.General.Statistics.DataProvider
                     {
                         DataProviderVariables.Remove(variable);
                     }
-                    result = true;
                 }
                 else
                 {
