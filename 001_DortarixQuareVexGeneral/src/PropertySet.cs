@@ -98,9 +98,14 @@ namespace Dortarix.QuareVex.General
             LoadProperties(Cache.Keys.ToArray());
         }
 
+        /// <summary>
+        /// Writes the Dirty entries into Cache; they are then no longer dirty.
+        /// </summary>
         public virtual void FlushProperties()
         {
-            throw new NotImplementedException();
+            foreach (var pair in Dirty)
+                Cache[pair.Key] = pair.Value;
+            Dirty.Clear();
         }
 
         public virtual void FullPropertiesLoad()

@@ -3,6 +3,9 @@ namespace Dortarix.QuareVex.General
     using System;
     using System.Collections.Generic;
 
+    // Second copies of SearchFilter and NArySearchFilter; the ones in SearchFilter.cs and
+    // NArySearchFilter.cs are built (README).
+#if false
     public interface SearchFilter<T>
     {
         Func<T, bool> Filter { get; }
@@ -12,6 +15,7 @@ namespace Dortarix.QuareVex.General
     {
         IEnumerable<SearchFilter<T>> SearchFilters { get; }
     }
+#endif
 
     public sealed class BoolSearchFilter<T> : SearchFilter<T>
     {

@@ -290,12 +290,13 @@ namespace Dortarix.QuareVex.General.Serialization
 								}
 							}
 						}
+						// Served from the cache: nothing was fetched, so no dirty flag changes.
+						return propertyValues;
 					}
 				}
 			}
 
-			// If nothing was cached and nothing is missing, propertyNames can stay null and this
-			// loop throws. A fetch also resets the dirty flag, so pending edits are dropped.
+			// The fetched values are cached, and a fetch resets their dirty flags.
 			int j = 0;
 			foreach (string name in propertyNames)
 			{
@@ -326,8 +327,7 @@ namespace Dortarix.QuareVex.General.Serialization
 			}
 		}
 		/// <summary>
-		/// Only names flagged dirty are sent. The flags stay set, so a second Flush sends the same
-		/// values again.
+		/// Only names flagged dirty are sent; they are then no longer dirty.
 		/// </summary>
 		public void Flush()
 		{
@@ -347,6 +347,10 @@ namespace Dortarix.QuareVex.General.Serialization
 					if (data.Count > 0)
 					{
 						propertySet.SetProperties(data);
+						foreach (DictionaryEntry de in data)
+						{
+							dirty[de.Key] = false;
+						}
 					}
 					break;
 				}
