@@ -1,9 +1,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
-using System.IO;
 using System.Linq;
-using System.Runtime.Serialization.Formatters.Binary;
 using System.Text;
 using System.Web.Script.Serialization;
 using Dortarix.QuareVex.General.Calendar;
@@ -19,20 +17,6 @@ namespace Dortarix.QuareVex.General.Tests
 {
     public class DataClassesTests
     {
-        private static byte[] Serialize(object value)
-        {
-            using (var stream = new MemoryStream())
-            {
-                new BinaryFormatter().Serialize(stream, value);
-                return stream.ToArray();
-            }
-        }
-
-        private static T Deserialize<T>(byte[] bytes)
-        {
-            return (T)new BinaryFormatter().Deserialize(new MemoryStream(bytes));
-        }
-
         private static AnalysisService Analysis(string dwSource, string asSource, params DataWarehouseInstance[] instances)
         {
             return new AnalysisService(dwSource, "DW", "u", "p", "AS", asSource, "http://pump", "u", "p", "dom", instances.ToList(), dwSource);
@@ -246,24 +230,24 @@ namespace Dortarix.QuareVex.General.Tests
                 new ServerBusyException("gate", 5, 2.5, 10, 1),
                 new MaxQueueSizeReachedException("gate", 10),
             };
-            foreach (var exception in exceptions)
+            var copies = exceptions.Select(exception => Isolated.Deserialize<Exception>(Isolated.Serialize(exception))).ToArray();
+            for (int i = 0; i < exceptions.Length; i++)
             {
-                var copy = Deserialize<Exception>(Serialize(exception));
-                Assert.IsType(exception.GetType(), copy);
-                Assert.Equal(exception.ToString(), copy.ToString());
-                Assert.Equal(exception.Message, copy.Message);
+                Assert.IsType(exceptions[i].GetType(), copies[i]);
+                Assert.Equal(exceptions[i].ToString(), copies[i].ToString());
+                Assert.Equal(exceptions[i].Message, copies[i].Message);
             }
-            Assert.Equal(42, Deserialize<RadVisionException>(Serialize(exceptions[1])).RVError);
-            Assert.Equal(CallControlException.ExceptionType.SwitchingBusy, Deserialize<CallControlException>(Serialize(exceptions[0])).Type);
-            Assert.Equal(2.5, Deserialize<ServerBusyException>(Serialize(exceptions[15])).ExpectedWaitingTime);
-            Assert.Equal((StatisticsExceptionError)1, Deserialize<StatisticsException>(Serialize(exceptions[14])).ExceptionCode);
-            Assert.Equal("ScreenRecordingExceptionType:NoAvailableGateways", Deserialize<ScreenRecordingException>(Serialize(exceptions[12])).GetCode());
+            Assert.Equal(42, ((RadVisionException)copies[1]).RVError);
+            Assert.Equal(CallControlException.ExceptionType.SwitchingBusy, ((CallControlException)copies[0]).Type);
+            Assert.Equal(2.5, ((ServerBusyException)copies[15]).ExpectedWaitingTime);
+            Assert.Equal((StatisticsExceptionError)1, ((StatisticsException)copies[14]).ExceptionCode);
+            Assert.Equal("ScreenRecordingExceptionType:NoAvailableGateways", ((ScreenRecordingException)copies[12]).GetCode());
         }
 
         [Fact]
         public void BinaryContainerAndScriptArgumentCarryTheirValues()
         {
-            var container = Deserialize<BinaryContainer>(Serialize(new BinaryContainer(new ArrayList { "x", 2 })));
+            var container = Isolated.Deserialize<BinaryContainer>(Isolated.Serialize(new BinaryContainer(new ArrayList { "x", 2 })));
             Assert.Equal(new ArrayList { "x", 2 }, (ArrayList)container.Value);
             Assert.Null(new BinaryContainer(null).Value);
 
@@ -287,15 +271,15 @@ namespace Dortarix.QuareVex.General.Tests
             Assert.Equal("main", instance.Name);
             Assert.Equal(plain, instance.LoggingConnection);
 
-            var bytes = Serialize(instance);
+            var bytes = Isolated.Serialize(instance);
             Assert.DoesNotContain("Initial Catalog", Encoding.UTF8.GetString(bytes));
-            var copy = Deserialize<Instance>(bytes);
+            var copy = Isolated.Deserialize<Instance>(bytes);
             Assert.IsType<InstanceEx>(copy);
             Assert.Equal(plain, copy.ProvisioningConnection);
             Assert.Equal(runtime, copy.RuntimeConnection);
             Assert.Null(copy.HistoricalReportingConnection);
             Assert.Equal(InstanceState.Running, ((InstanceEx)copy).InstanceState);
-            Assert.Equal(plain, Deserialize<Instance>(Serialize(new Instance("x", plain, plain, plain, plain, false, false, false, false, IPVersion.IPv4))).ReportingConnection);
+            Assert.Equal(plain, Isolated.Deserialize<Instance>(Isolated.Serialize(new Instance("x", plain, plain, plain, plain, false, false, false, false, IPVersion.IPv4))).ReportingConnection);
         }
     }
 }

@@ -3,6 +3,8 @@ using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using System.Reflection;
+using System.Runtime.Serialization.Formatters.Binary;
+using System.Threading;
 
 namespace Dortarix.QuareVex.General.Tests
 {
@@ -41,6 +43,36 @@ namespace Dortarix.QuareVex.General.Tests
             catch (CannotUnloadAppDomainException)
             {
             }
+        }
+
+        /// <summary>
+        /// Polls condition every 50 ms for up to 10 s; true once it holds.
+        /// </summary>
+        public static bool Eventually(Func<bool> condition)
+        {
+            for (int i = 0; i < 200; i++)
+            {
+                if (condition())
+                {
+                    return true;
+                }
+                Thread.Sleep(50);
+            }
+            return false;
+        }
+
+        public static byte[] Serialize(object value)
+        {
+            using (var stream = new MemoryStream())
+            {
+                new BinaryFormatter().Serialize(stream, value);
+                return stream.ToArray();
+            }
+        }
+
+        public static T Deserialize<T>(byte[] bytes)
+        {
+            return (T)new BinaryFormatter().Deserialize(new MemoryStream(bytes));
         }
 
         public static int FreePort()

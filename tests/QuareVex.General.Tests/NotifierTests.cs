@@ -83,32 +83,14 @@ namespace Dortarix.QuareVex.General.Tests
         }
     }
 
-    public sealed class NotifierFixture : IDisposable
+    /// <summary>
+    /// Each test class gets a stand-in and a client of its own from OneSocketFixture.
+    /// </summary>
+    public class NotifierTests : IClassFixture<OneSocketFixture>
     {
-        public readonly Isolated Server = new Isolated("server");
-        public readonly Isolated Client = new Isolated("client");
+        private readonly OneSocketFixture fixture;
 
-        public NotifierFixture()
-        {
-            int remotingPort = Isolated.FreePort();
-            Server.Run(Node.StartStandIn, Isolated.StandInSettings(remotingPort, Isolated.FreePort(), Isolated.FreePort()));
-            Client.Run(Node.StartClient, Tuple.Create(remotingPort, true));
-        }
-
-        public void Dispose()
-        {
-            Client.Run(Node.Stop);
-            Server.Run(Node.Stop);
-            Client.Dispose();
-            Server.Dispose();
-        }
-    }
-
-    public class NotifierTests : IClassFixture<NotifierFixture>
-    {
-        private readonly NotifierFixture fixture;
-
-        public NotifierTests(NotifierFixture fixture)
+        public NotifierTests(OneSocketFixture fixture)
         {
             this.fixture = fixture;
         }
@@ -116,25 +98,8 @@ namespace Dortarix.QuareVex.General.Tests
         private string WaitFor(string expected, params int[] types)
         {
             string received = null;
-            for (int i = 0; i < 200 && received != expected; i++)
-            {
-                Thread.Sleep(50);
-                received = fixture.Client.Run(Listener.Received, types);
-            }
+            Isolated.Eventually(() => (received = fixture.Client.Run(Listener.Received, types)) == expected);
             return received;
-        }
-
-        private static bool Eventually(Func<bool> condition)
-        {
-            for (int i = 0; i < 200; i++)
-            {
-                if (condition())
-                {
-                    return true;
-                }
-                Thread.Sleep(50);
-            }
-            return false;
         }
 
         [Fact]
@@ -179,11 +144,11 @@ namespace Dortarix.QuareVex.General.Tests
         {
             Assert.Equal(Level.Info, fixture.Client.Run(StartTraceClient));
             fixture.Client.Run(() => { Listener.Tracer.WriteAll(Level.Info, "remember this line"); Listener.Tracer.Report(); return 0; });
-            Assert.True(Eventually(() => fixture.Server.Run(() => Node.StandIn.BaseService.Dumps.Values.Any(d => d.Key == "reporter" && d.Value.Contains("remember this line")))), "report");
+            Assert.True(Isolated.Eventually(() => fixture.Server.Run(() => Node.StandIn.BaseService.Dumps.Values.Any(d => d.Key == "reporter" && d.Value.Contains("remember this line")))), "report");
 
             // the profile changes on the server; the notifier tells the client to read it again
             fixture.Server.Run(() => { Node.StandIn.BaseService.Settings.TraceProfiles[2005].level = Level.Verbose; return 0; });
-            Assert.True(Eventually(() =>
+            Assert.True(Isolated.Eventually(() =>
             {
                 fixture.Client.Run(Listener.SendContext, Tuple.Create((int)DBChangeOperation.UpdateProfile, (object)null, "2005"));
                 return fixture.Client.Run(() => Listener.Tracer.Parameters.level) == Level.Verbose;
@@ -202,10 +167,7 @@ namespace Dortarix.QuareVex.General.Tests
             else
             {
                 var reconfigurator = new LocationStorageReconfiguratorNotifier<LocationStorage>(Node.LocationStorage, "notified", false, null);
-                for (int i = 0; i < 200 && (reconfigurator.ReconfiguratorEntity == null || !reconfigurator.ReconfiguratorEntity.GetEntityID().hasIdentity); i++)
-                {
-                    Thread.Sleep(50);
-                }
+                Isolated.Eventually(() => reconfigurator.ReconfiguratorEntity != null && reconfigurator.ReconfiguratorEntity.GetEntityID().hasIdentity);
             }
             return Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port;
         }
@@ -216,10 +178,10 @@ namespace Dortarix.QuareVex.General.Tests
             int realPort = fixture.Client.Run(() => Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port);
             Assert.Equal(1, fixture.Client.Run(StartReconfigurator, false));
             fixture.Client.Run(Listener.SendContext, Tuple.Create(3000, (object)new ComponentLocationChangedEventValue(Event.ComponentLocation.LocationChanged, new List<INodeInfo>()), (string)null));
-            Assert.True(Eventually(() => fixture.Client.Run(() => Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port) == realPort));
+            Assert.True(Isolated.Eventually(() => fixture.Client.Run(() => Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port) == realPort));
 
             Assert.Equal(1, fixture.Client.Run(StartReconfigurator, true));
-            Assert.True(Eventually(() => fixture.Client.Run(() => Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port) == realPort));
+            Assert.True(Isolated.Eventually(() => fixture.Client.Run(() => Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port) == realPort));
         }
     }
 }

@@ -207,13 +207,8 @@ namespace Dortarix.QuareVex.General.Tests
                 sender.DebugCommand("workdispatcher;setminthread;7");
                 return 0;
             }, fixture.ServerPort);
-            float threads = 0;
-            for (int i = 0; i < 100 && threads != 7; i++)
-            {
-                Thread.Sleep(50);
-                threads = fixture.Server.Run(() => WorkDispatcher.InitialThreads);
-            }
-            Assert.Equal(7f, threads);
+            Isolated.Eventually(() => fixture.Server.Run(() => WorkDispatcher.InitialThreads) == 7);
+            Assert.Equal(7f, fixture.Server.Run(() => WorkDispatcher.InitialThreads));
         }
     }
 
@@ -262,10 +257,7 @@ namespace Dortarix.QuareVex.General.Tests
                     OneSocketSender.Connect(EntityType.QuareVexSM).AsyncBroadcastRequest(null, null, typeof(Stateless.IDataBagStateless).AssemblyQualifiedName, "AddData", 5, "key", "both");
                     return 0;
                 });
-                for (int i = 0; i < 100 && (first.Run(() => Node.StandIn.Handler.GetData(5, "key")) == null || second.Run(() => Node.StandIn.Handler.GetData(5, "key")) == null); i++)
-                {
-                    Thread.Sleep(50);
-                }
+                Isolated.Eventually(() => first.Run(() => Node.StandIn.Handler.GetData(5, "key")) != null && second.Run(() => Node.StandIn.Handler.GetData(5, "key")) != null);
                 Assert.Equal("both", first.Run(() => (string)Node.StandIn.Handler.GetData(5, "key")));
                 Assert.Equal("both", second.Run(() => (string)Node.StandIn.Handler.GetData(5, "key")));
 

@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using System.IO;
-using System.Runtime.Serialization.Formatters.Binary;
 using Dortarix.QuareVex.General.Statistics.DataProvider;
 using Xunit;
 
@@ -10,17 +8,6 @@ namespace Dortarix.QuareVex.General.Tests
 {
     public class StatisticsTests
     {
-        private static T RoundTrip<T>(T value)
-        {
-            var formatter = new BinaryFormatter();
-            using (var stream = new MemoryStream())
-            {
-                formatter.Serialize(stream, value);
-                stream.Position = 0;
-                return (T)formatter.Deserialize(stream);
-            }
-        }
-
         [Fact]
         public void SDPDataTableKeepsItsRowsThroughBinaryFormatter()
         {
@@ -31,7 +18,7 @@ namespace Dortarix.QuareVex.General.Tests
             table.DataTableRows[0][SDPVariable.AgentsReadyCount.ToString()] = 3;
             table.DataTableRows[1][SDPVariable.Name.ToString()] = "Sales";
 
-            SDPDataTable copy = RoundTrip(table);
+            SDPDataTable copy = Isolated.Deserialize<SDPDataTable>(Isolated.Serialize(table));
 
             Assert.Equal(SDPDataTableType.SkillSDPDT, copy.DataTableType);
             Assert.Equal(new List<SDPVariable> { SDPVariable.AgentsReadyCount, SDPVariable.Name }, copy.Columns);

@@ -49,15 +49,6 @@ namespace Dortarix.QuareVex.General.Tests
             return gates.GetFrontGate(RequestType.Agent).Enqueue(request);
         }
 
-        private bool WaitFor(Func<bool> condition)
-        {
-            for (int i = 0; i < 200 && !condition(); i++)
-            {
-                Thread.Sleep(25);
-            }
-            return condition();
-        }
-
         [Fact]
         public void AConcurrencyLimitHoldsRequestsUntilASlotFreesAndRefusesThoseThatWouldWaitTooLong()
         {
@@ -66,11 +57,11 @@ namespace Dortarix.QuareVex.General.Tests
             Assert.True(Enqueue(gates, work, 1));
             Assert.True(Enqueue(gates, work, 2));
             Assert.False(Enqueue(gates, work, 3));
-            Assert.True(WaitFor(() => work.Running == 2));
+            Assert.True(Isolated.Eventually(() => work.Running == 2));
             Thread.Sleep(100);
             Assert.Equal(2, work.Running);
             work.Open.Set();
-            Assert.True(WaitFor(() => results.Count == 3));
+            Assert.True(Isolated.Eventually(() => results.Count == 3));
             Assert.Equal(3, results[3]);
 
             // once executions take time, a request whose timeout is shorter than the expected wait is refused
@@ -81,7 +72,7 @@ namespace Dortarix.QuareVex.General.Tests
             Assert.False(Enqueue(gates, slow, 7, timeout: 0));
             Assert.IsType<ServerBusyException>(results[7]);
             slow.Open.Set();
-            Assert.True(WaitFor(() => results.Count == 7));
+            Assert.True(Isolated.Eventually(() => results.Count == 7));
         }
 
         [Fact]
@@ -96,10 +87,10 @@ namespace Dortarix.QuareVex.General.Tests
                 Enqueue(gates, work, n);
             }
             // two pass at once, whichever reach the window gate first; the third waits for the window to end
-            Assert.True(WaitFor(() => results.Count == 2));
+            Assert.True(Isolated.Eventually(() => results.Count == 2));
             Thread.Sleep(300);
             Assert.Equal(2, results.Count);
-            Assert.True(WaitFor(() => results.Count == 3));
+            Assert.True(Isolated.Eventually(() => results.Count == 3));
             Assert.True(DateTime.Now - start > TimeSpan.FromMilliseconds(1200));
         }
 
@@ -109,7 +100,7 @@ namespace Dortarix.QuareVex.General.Tests
             var work = new Work();
             var gates = Gates(new ThrottlingConfiguration(1));
             Enqueue(gates, work, 0);
-            Assert.True(WaitFor(() => work.Running == 1));
+            Assert.True(Isolated.Eventually(() => work.Running == 1));
             for (int n = 1; n <= 1001; n++)
             {
                 Enqueue(gates, work, n);
@@ -117,7 +108,7 @@ namespace Dortarix.QuareVex.General.Tests
             Assert.False(Enqueue(gates, work, 1002));
             Assert.IsType<MaxQueueSizeReachedException>(results[1002]);
             work.Open.Set();
-            Assert.True(WaitFor(() => results.Count == 1003));
+            Assert.True(Isolated.Eventually(() => results.Count == 1003));
         }
     }
 }
