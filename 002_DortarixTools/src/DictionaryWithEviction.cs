@@ -130,7 +130,7 @@ namespace Dortarix.Tools
             }
             set
             {
-                _dictionary.TryAdd(key,new Data { Key = key, Value = value });
+                _dictionary[key] = new Data { Key = key, Value = value };
             }
         }
 

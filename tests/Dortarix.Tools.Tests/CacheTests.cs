@@ -38,6 +38,8 @@ namespace Dortarix.Tools.Tests
                 int value;
                 Assert.False(dictionary.TryGetValue("old", out value));
                 Assert.True(dictionary.TryGetValue("used", out value));
+                dictionary["used"] = 5;
+                Assert.Equal(5, dictionary["used"]);
             }
         }
 

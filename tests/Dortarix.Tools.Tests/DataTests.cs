@@ -22,6 +22,7 @@ namespace Dortarix.Tools.Tests
             Assert.Equal("7", document.DocumentElement.GetAttribute("id"));
             Assert.Equal("a < b", document.DocumentElement["note"].InnerText);
             Assert.StartsWith("<?xml", xml.XMLWithHeader());
+            Assert.Contains("\n  <agent>ann</agent>", xml.XMLWithHeader(true).Replace("\r", ""));
         }
 
         [Fact]

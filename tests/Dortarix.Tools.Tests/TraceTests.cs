@@ -55,9 +55,9 @@ namespace Dortarix.Tools.Tests
             {
                 trace.WriteAll(Level.Error, line);
             }
-            // the first file is closed and zipped in the background when the second one opens
+            // the first file is closed, zipped and deleted in the background when the second one opens
             string logs = Path.Combine(folder, "Logs");
-            for (int i = 0; i < 100 && Directory.GetFiles(logs, "_big.*.zip").Length == 0; i++)
+            for (int i = 0; i < 100 && (Directory.GetFiles(logs, "_big.*.zip").Length == 0 || Directory.GetFiles(logs, "big.*.log").Length > 1); i++)
             {
                 Thread.Sleep(50);
             }

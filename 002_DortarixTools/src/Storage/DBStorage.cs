@@ -159,7 +159,7 @@ namespace Dortarix.Tools.Storage
             {
                 if (tracer != null)
                     tracer.WriteAll(Dortarix.Tools.Trace.Level.Error, "DB: " + MethodBase.GetCurrentMethod().Name + ", Number: " + ex.Number + ", Exception: " + ex);
-                if (RetryDBOperation(ex))
+                if (RetryDBOperation(ex, randomSleep, maxRetries))
                 {
                     if (tracer != null)
                         tracer.WriteAll(Dortarix.Tools.Trace.Level.Info, "DB: RETRY OPERATION - " + MethodBase.GetCurrentMethod().Name);

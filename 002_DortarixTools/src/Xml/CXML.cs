@@ -126,7 +126,7 @@ namespace Dortarix.Tools.Xml
 		{
 		    try
 		    {
-		        var encoding = getEncoding(xml);
+		        var encoding = new UTF8Encoding(false);
 		        var doc = new XmlDocument();
                 doc.LoadXml(xml);
 
