@@ -17,6 +17,7 @@ namespace Dortarix.QuareVex.General
     }
 #endif
 
+    [Serializable]
     public sealed class BoolSearchFilter<T> : SearchFilter<T>
     {
         public static readonly BoolSearchFilter<T> TrueSearchFilter = new BoolSearchFilter<T>(true);
@@ -42,6 +43,7 @@ namespace Dortarix.QuareVex.General
         #endregion
     }
 
+    [Serializable]
     public abstract class AbstractNArySearchFilter<T> : NArySearchFilter<T>
     {
         protected IList<SearchFilter<T>> searchFilters;
@@ -110,6 +112,7 @@ namespace Dortarix.QuareVex.General
         #endregion
     }
 
+    [Serializable]
     public sealed class AndSearchFilter<T> : AbstractNArySearchFilter<T>
     {
         public AndSearchFilter(SearchFilter<T> first, SearchFilter<T> second, params SearchFilter<T>[] others)
@@ -133,6 +136,7 @@ namespace Dortarix.QuareVex.General
         #endregion
     }
 
+    [Serializable]
     public sealed class OrSearchFilter<T> : AbstractNArySearchFilter<T>
     {
         public OrSearchFilter(SearchFilter<T> first, SearchFilter<T> second, params SearchFilter<T>[] others)

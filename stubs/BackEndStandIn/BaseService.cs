@@ -1,5 +1,5 @@
 // The stand-in's base service, published over .NET Remoting: it answers what LocationStorage asks
-// (component locations and hosts, destinations, IP versions, connection strings) from
+// (component locations and hosts, destinations, IP versions, connection strings, instances) from
 // standin.json; every other member refuses plainly.
 using System;
 using System.Collections;
@@ -83,10 +83,31 @@ namespace BackEndStandIn
         public Dortarix.QuareVex.General.SystemState SystemState { get { throw Refused(); } }
         public System.Collections.ArrayList CompleteSystemState { get { throw Refused(); } }
         public System.Collections.ArrayList CompleteAppState { get { throw Refused(); } }
-        public Dortarix.QuareVex.General.IInstanceList Instances { get { return new Dortarix.QuareVex.General.Serialization.InstanceList(); } }
+        public Dortarix.QuareVex.General.IInstanceList Instances
+        {
+            get
+            {
+                var list = new Dortarix.QuareVex.General.Serialization.InstanceList();
+                foreach (string name in Settings.Instances.Keys)
+                {
+                    list.Add(GetInstance(name));
+                }
+                return list;
+            }
+        }
         public Dortarix.QuareVex.General.IInstanceList InstancesEx { get { throw Refused(); } }
         public Dortarix.QuareVex.General.IInstanceList GetInstancesEx(bool readState) { throw Refused(); }
-        public Dortarix.QuareVex.General.IInstance GetInstance(string instanceName) { throw Refused(); }
+        public Dortarix.QuareVex.General.IInstance GetInstance(string instanceName)
+        {
+            InstanceSettings instance;
+            if (!Settings.Instances.TryGetValue(instanceName, out instance))
+            {
+                throw Refused();
+            }
+            Func<string, string> connection = name => { string value; instance.Connections.TryGetValue(name, out value); return value; };
+            return new Dortarix.QuareVex.General.Serialization.Instance(instanceName, connection("ProvisioningConnection"), connection("LoggingConnection"),
+                connection("ReportingConnection"), connection("HistoricalReportingConnection"), false, false, true, instance.Nat, IPVersion.IPv4, connection("RuntimeConnection"));
+        }
         public System.Collections.Hashtable SystemComponents { get { return components; } }
         public Dortarix.QuareVex.General.ConfigurationParametersDS GetSystemConfigurationParameters(int componentID) { throw Refused(); }
         public Dortarix.QuareVex.General.ConfigurationParametersDS GetSystemConfigurationParameters() { throw Refused(); }

@@ -18,6 +18,8 @@ namespace BackEndStandIn
         /// <summary>Service properties by service id.</summary>
         public Dictionary<int, Dictionary<string, object>> Services = new Dictionary<int, Dictionary<string, object>>();
         public List<int> Supervisors = new List<int>();
+        /// <summary>Instances by (lower-case) name.</summary>
+        public Dictionary<string, InstanceSettings> Instances = new Dictionary<string, InstanceSettings>();
         /// <summary>Trace parameters by profile (component) id.</summary>
         public Dictionary<long, Dortarix.Tools.Trace.TraceParameters> TraceProfiles = new Dictionary<long, Dortarix.Tools.Trace.TraceParameters>();
 
@@ -30,5 +32,12 @@ namespace BackEndStandIn
         {
             return "http://" + Host + ":" + port + "/";
         }
+    }
+
+    public class InstanceSettings
+    {
+        public bool Nat;
+        /// <summary>Connection strings by IInstance property name.</summary>
+        public Dictionary<string, string> Connections = new Dictionary<string, string>();
     }
 }

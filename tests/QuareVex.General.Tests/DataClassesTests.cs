@@ -8,6 +8,7 @@ using Dortarix.QuareVex.General.Calendar;
 using Dortarix.QuareVex.General.OneSocket;
 using Dortarix.QuareVex.General.Serialization;
 using Dortarix.QuareVex.General.Statistics.Serialization;
+using Dortarix.QuareVex.General.Storage.Location;
 using Dortarix.QuareVex.General.Throttling;
 using Dortarix.Tools;
 using Xunit;
@@ -91,11 +92,13 @@ namespace Dortarix.QuareVex.General.Tests
             Assert.Empty(AddressTypeRule.CreateDataModel(null).TimeZone.Rows);
         }
 
+        [Serializable]
         private class Even : SearchFilter<int>
         {
             public Func<int, bool> Filter { get { return x => x % 2 == 0; } }
         }
 
+        [Serializable]
         private class Positive : SearchFilter<int>
         {
             public Func<int, bool> Filter { get { return x => x > 0; } }
@@ -111,6 +114,9 @@ namespace Dortarix.QuareVex.General.Tests
             Assert.Equal(new[] { -2, 1, 2 }, new[] { -2, -1, 1, 2 }.Where(or.Filter));
             Assert.True(and.NeutralOperator);
             Assert.True(new OrSearchFilter<int>(new Even(), BoolSearchFilter<int>.TrueSearchFilter).Filter(-1));
+            // Sent to a remote ServerManager, a filter must survive serialization.
+            var copy = Isolated.Deserialize<AndSearchFilter<int>>(Isolated.Serialize(new AndSearchFilter<int>(or, BoolSearchFilter<int>.TrueSearchFilter)));
+            Assert.Equal(new[] { -2, 1, 2 }, new[] { -2, -1, 1, 2 }.Where(copy.Filter));
         }
 
         [Fact]
@@ -139,8 +145,24 @@ namespace Dortarix.QuareVex.General.Tests
             var read = new PropertyController(set) { CacheType = PropertyController.CacheTypeType.ReadCache };
             read["b"] = 5;
             Assert.Equal(5, set.GetProperty("b"));
+            read.SetProperties(new Hashtable { { "b", 6 } });
+            Assert.Equal(6, read["b"]);
             new PropertyController(set)["c"] = 7;
             Assert.Equal(7, set.GetProperty("c"));
+        }
+
+        [Fact]
+        public void LocationStorageKeepsAnUpdatedLocationAsAComponent()
+        {
+            HostingHelper.SetSystemContext();
+            var storage = new LocationStorage((int)EntityType.QuareVexScriptEngine);
+            storage.UpdateSystemLocation("Data Source=127.0.0.1", "", new Hashtable { { 2006, new BackEndStandIn.StandInComponent(2006, "http://127.0.0.1:5/") } });
+            storage.UpdateComponentLocation(2006, "http://127.0.0.1:6/");
+            storage.UpdateComponentLocation(7, "http://127.0.0.1:7/");
+
+            Assert.Equal(new[] { "http://127.0.0.1:6/" }, storage.GetComponentLocation(2006));
+            Assert.Equal(5, storage.GetComponentIPEndPoint(2006, Dortarix.Tools.IPVersion.IPv4)[0].Port);
+            Assert.Equal(new[] { "http://127.0.0.1:7/" }, storage.GetComponentLocation(7));
         }
 
         [Fact]

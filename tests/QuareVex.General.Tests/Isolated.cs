@@ -95,6 +95,7 @@ namespace Dortarix.QuareVex.General.Tests
                 ", \"servedComponents\": [ 1005, 2006, 2009 ], \"clientComponents\": { \"2005\": " + clientPort + " }," +
                 " \"connections\": { \"SystemConnection\": \"Data Source=127.0.0.1;Initial Catalog=System\" }," +
                 " \"services\": { \"12\": { \"ServiceName\": \"Sales\", \"WrapUpTimeOut\": 30 } }, \"supervisors\": [ 7 ]," +
+                " \"instances\": { \"sales\": { \"nat\": true, \"connections\": { \"ProvisioningConnection\": \"Data Source=127.0.0.1;Initial Catalog=Sales\" } } }," +
                 " \"traceProfiles\": { \"2005\": { \"level\": \"Info\", \"UseTraceService\": true, \"TraceTime\": 60, \"UseFile\": true, \"WriteInSeparatedThread\": false," +
                 " \"FilePath\": \"" + Path.Combine(Path.GetTempPath(), "trace-" + Guid.NewGuid().ToString("N")) + "\", \"MaxFilesSizeMBytes\": 1, \"MaxDaysToKeep\": 30 } } }");
             return path;

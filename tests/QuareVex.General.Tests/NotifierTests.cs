@@ -172,13 +172,37 @@ namespace Dortarix.QuareVex.General.Tests
             return Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port;
         }
 
+        /// <summary>
+        /// In the context of the stand-in's instance "sales": its NAT flag, provisioning connection
+        /// and server manager port, after giving it a stale server manager location when stale is set.
+        /// </summary>
+        public static string InSalesInstance(bool stale)
+        {
+            HostingHelper.SetInstanceContext("sales");
+            try
+            {
+                if (stale)
+                {
+                    Node.LocationStorage.UpdateLocation(Node.LocationStorage.BaseService.GetInstance("sales"), new Hashtable { { 2006, new StandInComponent(2006, "http://127.0.0.1:1/") } });
+                }
+                return Node.LocationStorage.NAT + " " + Node.LocationStorage.DBProvisioningConnection + " " + Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port;
+            }
+            finally
+            {
+                HostingHelper.SetSystemContext();
+            }
+        }
+
         [Fact]
         public void TheReconfiguratorsReloadLocationsOnEvent3000AndOnTheirTimer()
         {
             int realPort = fixture.Client.Run(() => Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port);
+            Assert.Equal("True Data Source=127.0.0.1;Initial Catalog=Sales 1", fixture.Client.Run(InSalesInstance, true));
             Assert.Equal(1, fixture.Client.Run(StartReconfigurator, false));
             fixture.Client.Run(Listener.SendContext, Tuple.Create(3000, (object)new ComponentLocationChangedEventValue(Event.ComponentLocation.LocationChanged, new List<INodeInfo>()), (string)null));
             Assert.True(Isolated.Eventually(() => fixture.Client.Run(() => Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port) == realPort));
+            // each instance of the base service is reconfigured too
+            Assert.True(Isolated.Eventually(() => fixture.Client.Run(InSalesInstance, false).EndsWith(" " + realPort)));
 
             Assert.Equal(1, fixture.Client.Run(StartReconfigurator, true));
             Assert.True(Isolated.Eventually(() => fixture.Client.Run(() => Node.LocationStorage.GetComponentIPEndPoint(2006, IPVersion.IPv4)[0].Port) == realPort));

@@ -138,8 +138,8 @@ namespace Dortarix.QuareVex.General.Serialization
 		}
 
 		/// <summary>
-		/// In ReadCache mode the values are not put in the cache. They are only written through
-		/// when dirtyFlg is set. In FullCache mode each value is cached and marked with dirtyFlg.
+		/// In ReadCache mode the values are only written through, and cached, when dirtyFlg is
+		/// set. In FullCache mode each value is cached and marked with dirtyFlg.
 		/// In NoCache mode nothing happens.
 		/// </summary>
 		public void CacheProperties(string[] properties, object[] values, bool dirtyFlg)
@@ -161,6 +161,8 @@ namespace Dortarix.QuareVex.General.Serialization
 					foreach (string name in properties)
 					{
 						data[name] = values[i];
+						if (dirtyFlg)
+							cache[name] = values[i];
 						i++;
 					}
 					if (dirtyFlg)

@@ -117,10 +117,10 @@ namespace Dortarix.QuareVex.General.Serialization.Proxys
 		#region INotifierEventHandlers Members
 
 		/// <summary>
-		/// Call <c>IStatisticsService.OnAnyNotification</c> method.
+		/// Call <c>IInternalNotifierReceiver.OnAnyNotification</c> method.
 		/// </summary>
 		public void OnAnyNotification(object sender, NotifierServiceEventArgs e)
-		{ AsyncRequest(MethodBase.GetCurrentMethod().Name, sender, e); }
+		{ AsyncRequest<IInternalNotifierReceiver>(MethodBase.GetCurrentMethod().Name, sender, e); }
 
 		#endregion
 	}

@@ -406,8 +406,7 @@ namespace Dortarix.QuareVex.General.Storage.Location
             if ( Components == null ) {
                 throw new SystemDownException();
             }
-            // Returns null for an unknown ID. The cast throws if the entry was stored as a string
-            // by UpdateComponentLocation.
+            // Returns null for an unknown ID.
             return (IComponent)Components[inComponentID];
         }
 
@@ -678,15 +677,46 @@ namespace Dortarix.QuareVex.General.Storage.Location
         }
         public void UpdateComponentLocation(int inComponentID, string url)
         {
+            IComponent component = new UpdatedComponent(inComponentID, url, Components[inComponentID] as IComponent);
             try {
                 // Add throws for an existing key, and the handler then overwrites it, giving
-                // insert-or-replace. The value stored is a URL string, not an IComponent.
-                Components.Add(inComponentID, url);
+                // insert-or-replace.
+                Components.Add(inComponentID, component);
             }
             catch ( ArgumentException ) {
-                Components[inComponentID] = url;
+                Components[inComponentID] = component;
             }
         }        
+
+        /// <summary>
+        /// A component at a new URL; its other values come from the component it replaces.
+        /// </summary>
+        [Serializable]
+        private class UpdatedComponent : IComponent
+        {
+            public UpdatedComponent( int componentID, string url, IComponent replaced )
+            {
+                ComponentID = componentID;
+                URL = new[] { url };
+                if ( replaced != null ) {
+                    URLv4 = replaced.URLv4;
+                    URLv6 = replaced.URLv6;
+                    Instance = replaced.Instance;
+                    IsCluster = replaced.IsCluster;
+                    PrivateURL = replaced.PrivateURL;
+                    PublicURL = replaced.PublicURL;
+                }
+            }
+
+            public int ComponentID { get; private set; }
+            public string[] URL { get; private set; }
+            public string[] URLv4 { get; private set; }
+            public string[] URLv6 { get; private set; }
+            public string Instance { get; private set; }
+            public bool IsCluster { get; private set; }
+            public string[] PrivateURL { get; private set; }
+            public string[] PublicURL { get; private set; }
+        }
         
         /// <summary>
         /// Gets the complete url (full) of the specified component.

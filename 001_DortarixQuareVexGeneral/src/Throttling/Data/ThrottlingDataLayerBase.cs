@@ -49,7 +49,7 @@ namespace Dortarix.QuareVex.General.Throttling.Data
         /// <summary>
         /// Maps SQL Server error numbers to InvalidOperationException with the caller's messages:
         /// 547 is a constraint conflict, while 2627 and 2601 are duplicate-key errors. It returns
-        /// without throwing when ex is null or carries no errors.
+        /// without throwing for any other error, so the caller can retry it, and when ex is null.
         /// </summary>
         protected static void HandleSqlException(SqlException ex, string messagePKViolation, string messageFKViolation)
         {
@@ -67,9 +67,6 @@ namespace Dortarix.QuareVex.General.Throttling.Data
                     case 2601:
                         // Uniqueness violation
                         throw new InvalidOperationException(messagePKViolation, ex);
-
-                    default:
-                        throw ex;
                 }
             }
         }
