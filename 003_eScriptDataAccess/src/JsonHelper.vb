@@ -7,12 +7,12 @@ Imports System.Web.Script.Serialization
 Public Module JsonHelper
 
     ''' <summary>
-    ''' Pre-pass on SQL text before it is run: line breaks, tabs and runs of spaces become one
-    ''' space.
+    ''' Pre-pass on SQL text before it is run: runs of spaces and tabs become one space; line
+    ''' breaks stay, so a -- comment ends with its line.
     ''' </summary>
     Public Function PS_Set_SHA256Hash(ByVal Sql As String) As String
         If Sql Is Nothing Then Return Sql
-        Return Regex.Replace(Sql, "\s+", " ").Trim()
+        Return Regex.Replace(Sql, "[ \t]+", " ").Trim()
     End Function
 
     ''' <summary>

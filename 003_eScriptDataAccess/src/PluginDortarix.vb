@@ -560,9 +560,9 @@ Public Class PluginDortarix
                                     End If
                                     ' "MyDbName" and "MyHHScriptDisplayingName" are placeholders,
                                     ' filled in per table by the loop below. FieldReadOnly holds
-                                    ' the negation of computed, and type comes from the
-                                    ' access_type code.
-                                    myResult = myResult & "{""TableName"":""MyDbName"",""TableDisplayName"":""MyHHScriptDisplayingName"",""ColumnName"":""" & myFieldName & """,""displayColumnName"":""" & Replace(myID, """", String.Empty) & """,""FieldReadOnly"":" & (Not myComputed).ToString & ",""type"":""" & myFieldHTML & """,""TypeField"":""" & myTypeField & """},"
+                                    ' the negation of computed as a JSON boolean, and type
+                                    ' comes from the access_type code.
+                                    myResult = myResult & "{""TableName"":""MyDbName"",""TableDisplayName"":""MyHHScriptDisplayingName"",""ColumnName"":""" & myFieldName & """,""displayColumnName"":""" & Replace(myID, """", String.Empty) & """,""FieldReadOnly"":" & (Not myComputed).ToString.ToLower & ",""type"":""" & myFieldHTML & """,""TypeField"":""" & myTypeField & """},"
                                 End If
                             End If
                         Next j

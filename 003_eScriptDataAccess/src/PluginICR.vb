@@ -738,7 +738,7 @@ Public Class PluginICR
                     """Contact_Last_Name__c""" + ":" +
                     """" + Name + """" + ", " +
                     """Contact_First_Name__c""" + ":" +
-                    """" + FLname + """" + ", " +
+                    """" + FLname + """" +
                     "}"
 
             Dim aByte_ARRAY As Byte() = Encoding.UTF8.GetBytes(aString_SOQL)

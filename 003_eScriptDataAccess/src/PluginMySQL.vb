@@ -481,12 +481,12 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 				If Array_Field(2) <> "null" Then
 					myQuery = myQuery & "(" & Val(Array_Field(2)).ToString() & ")"
 				End If
-				myQuery = myQuery & " NOT "
+				myQuery = myQuery & " "
 
 				If Array_Field(3).ToLower() = "1" Then
 					myQuery = myQuery & "NULL"
 				Else
-					myQuery = myQuery & "NULL"
+					myQuery = myQuery & "NOT NULL"
 				End If
 				myQuery = myQuery & ","
 			Next
@@ -705,7 +705,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 				If Trim(Ligne).ToUpper() = "GO" Then
 					StatementWithoutComment &= ";"
 				Else
-					StatementWithoutComment &= Ligne
+					StatementWithoutComment &= Ligne & vbLf
 				End If
 			Next
 			StatementWithoutComment = JsonHelper.PS_Set_SHA256Hash(StatementWithoutComment)

@@ -640,7 +640,7 @@ Public Class PluginSQL
 					If Trim(Line).ToUpper = "GO" Then
 						sql &= vbCrLf
 					Else
-						sql &= Line
+						sql &= Line & vbCrLf
 					End If
 				Next
 

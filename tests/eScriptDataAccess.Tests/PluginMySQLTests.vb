@@ -33,15 +33,16 @@ Public Class PluginMySQLTests
         Dim Info = Connect(Plugin)
         Dim Table = NewTable()
 
-        Ok(Plugin.CreateFullTable(Info, Table, "ID;INT;null;0;0;1@NAME;VARCHAR;40;0;0;0@"))
+        Ok(Plugin.CreateFullTable(Info, Table, "ID;INT;null;0;0;1@NAME;VARCHAR;40;1;0;0@"))
         Assert.Equal(1, Rows(Plugin.GetListTable(Info)).Count(Function(r) CStr(r("OBJECT_NAME")) = Table))
         Assert.Contains(Rows(Plugin.GetDBSchematic(Info)), Function(r) CStr(r("OBJECT_NAME")) = Table)
-        Assert.Equal(2, Rows(Plugin.GetListColumns(Info, Table)).Length)
+        Dim Columns = Rows(Plugin.GetListColumns(Info, Table)).Select(Function(r) CStr(r("NAME")) & ":" & CStr(r("NULLABLE")))
+        Assert.Equal({"ID:NO", "NAME:YES"}, Columns.OrderBy(Function(c) c).ToArray())
         Assert.Single(Rows(Plugin.GetListPrimaryColumns(Info, Table)))
 
         Ok(Plugin.Insert_Query(Info, "INSERT INTO " & Table & " (ID, NAME) VALUES (1, 'Ann'), (2, 'Bob')"))
         Ok(Plugin.Update_Query(Info, "UPDATE " & Table & " SET NAME = 'Bea' WHERE ID = 2"))
-        Dim Selected = Rows(Plugin.Select_Query(Info, "SELECT NAME FROM " & Table & vbCrLf & " ORDER BY ID"))
+        Dim Selected = Rows(Plugin.Select_Query(Info, "SELECT NAME -- the names" & vbCrLf & "FROM " & Table & " ORDER BY ID"))
         Assert.Equal({"Ann", "Bea"}, Selected.Select(Function(r) CStr(r("NAME"))).ToArray())
         Assert.NotNull(Rows(Plugin.GetNbRows(Info, Table)).Single()("NB"))
 
@@ -65,7 +66,7 @@ Public Class PluginMySQLTests
         Ok(Plugin.AddTable(Info, Table, "bu"))
         Dim Columns = "[{""ColumnAction"":""new"",""ColumnName"":""CITY"",""ColumnType"":""varchar"",""ColumnSize"":""30"",""ColumnNullable"":""YES"",""ColumnDefault"":""Paris""}]"
         Ok(Plugin.UpdateColumns(Info, Table, Columns))
-        Dim Script = "/* fills the table */" & vbLf & "INSERT INTO " & Table & " (CITY) VALUES ('Lyon')" & vbLf & "GO" & vbLf & "INSERT INTO " & Table & " (ID) VALUES (7)"
+        Dim Script = "/* fills the table */" & vbLf & "INSERT INTO" & vbLf & Table & " (CITY) VALUES ('Lyon')" & vbLf & "GO" & vbLf & "INSERT INTO " & Table & " (ID) VALUES (7)"
         Ok(Plugin.CheckExecSqlScript(Info, Script, True))
         Dim Cities = Rows(Plugin.Select_Query(Info, "SELECT CITY FROM " & Table & " ORDER BY ID"))
         Assert.Equal({"Lyon", "Paris"}, Cities.Select(Function(r) CStr(r("CITY"))).ToArray())

@@ -35,7 +35,9 @@ Public Class RestPluginTests
         Dim Info = Plugin.InitCX(Description("agent-pwd"))
         Assert.True(Info.ErrorCode = String.Empty, Info.ErrorMessage)
         Assert.Equal(2, Info.Tables)
-        Assert.Contains("""ColumnName"":""Customer email"",""displayColumnName"":""EMAIL""", Plugin.GetDBSchematic(Info).JsonContent)
+        Dim Schema = Plugin.GetDBSchematic(Info).JsonContent
+        Assert.Contains("""ColumnName"":""Customer email"",""displayColumnName"":""EMAIL""", Schema)
+        Assert.All(JArray.Parse(Schema), Sub(c) Assert.Equal(JTokenType.Boolean, c("FieldReadOnly").Type))
 
         Dim Record As New CX_REQUEST With {.Table = "CONTACT_LIST_TABLE_12_members", .PK = "memberID", .PK_value = "101"}
         Record.DB_Columns.Add(New COLUMN_DESCRI("EMAIL", "ann@example.org"))
@@ -69,7 +71,7 @@ Public Class RestPluginTests
         Dim Info = Plugin.InitCX(New PluginICR.CX_DESCRIPTION("icr-user", "icr-pwd", Server.BaseUri & "/", String.Empty))
         Assert.True(Info.ErrorCode = String.Empty, Info.ErrorMessage)
         Dim Schema = Plugin.GetDBSchematic(Info)
-        Assert.Contains("""name"":""Rating"", ""spec.States"":"" tinyint(0,1,2)""", Schema.JsonContent)
+        Assert.Contains("""name"":""Rating"", ""spec.States"":""TINYINT"", ""spec.State"":""0,1,2""", Schema.JsonContent)
 
         Dim Account As New CX_REQUEST With {.Table = "account", .PK_value = "001A"}
         Account.DB_Columns.Add(New COLUMN_DESCRI("Rating", """2"""))
