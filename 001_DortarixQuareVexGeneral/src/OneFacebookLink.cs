@@ -33,7 +33,7 @@ namespace Dortarix.QuareVex.General
             if (result.ContainsKey("title")) Title = result["title"].ToString();
 
             // Video specific properties
-            if (result.ContainsKey("from")) Title = result["from"]["name"].ToString();
+            if (Title == null && result.ContainsKey("from")) Title = result["from"]["name"].ToString();
 
             if (result.ContainsKey("image")) Image = result["image"][0]["url"].ToString();
 
