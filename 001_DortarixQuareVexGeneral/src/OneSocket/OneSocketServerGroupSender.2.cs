@@ -115,13 +115,15 @@ namespace Dortarix.QuareVex.General.OneSocket
         internal void EnqueueRequest(OneSocketRequestInfo info)
         {
             IPEndPoint endPoint;
+            IPEndPoint[] allEndPoints;
+            lock (AllEndPointsLock)
+                allEndPoints = AllEndPoints;
 
             lock (ActiveEndPoints)
             {
                 if (ActiveEndPoints.Count == 0)
                 {
-                    lock (AllEndPointsLock)
-                        endPoint = AllEndPoints[lastIPEndPoint % AllEndPoints.Length];
+                    endPoint = allEndPoints[lastIPEndPoint % allEndPoints.Length];
                 }
                 else endPoint = ActiveEndPoints[lastIPEndPoint % ActiveEndPoints.Count];
                 // The counter is advanced under the same lock that reads it, so concurrent callers
