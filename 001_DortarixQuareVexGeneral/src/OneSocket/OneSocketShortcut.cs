@@ -109,6 +109,10 @@ namespace Dortarix.QuareVex.General.OneSocket
             catch ( Exception ex )
             {
                 OneSocket.WriteAll(Level.WARN, "OneSocket - invoke ", methodName, " in ", type, " Exception: ", ex.ToString());
+                if (callback != null)
+                {
+                    callback(new OneSocketAsyncResult(state, false, ex));
+                }
             }
         }
 
