@@ -22,6 +22,7 @@ namespace Dortarix.QuareVex.General.Remoting
     public class RemoteCallBackHandler : IDisposable
     {
         readonly Stack _stack;
+        [NonSerialized]
         string[] localHostsAndIPs = null;
         internal RemoteCallBackHandler(Stack stack)
         {
