@@ -70,6 +70,7 @@ namespace Dortarix.QuareVex.General.Serialization.EventValues
         {
             get
             {
+                if (agentServiceList == null) return new ArrayList();
                 IList agentServices = new ArrayList(agentServiceList.Count);
                 for (int i = 0; i < agentServiceList.Count; i++)
                 {
