@@ -398,12 +398,11 @@ namespace Dortarix.QuareVex.General.Serialization.Proxys
         }
 
         /// <summary>
-        /// The reply is unboxed to bool before it is widened to bool?, so a null reply throws and
-        /// is never returned as null.
+        /// The reply is unboxed directly to bool?, so a null reply is returned as null.
         /// </summary>
         public bool? DisconnectOnRecordingFail
         {
-            get { return (bool)GetProperty(MethodBase.GetCurrentMethod().Name); }
+            get { return (bool?)GetProperty(MethodBase.GetCurrentMethod().Name); }
         }
 
         public bool ScreenRecord
