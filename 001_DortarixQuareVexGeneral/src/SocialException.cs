@@ -41,7 +41,9 @@ namespace Dortarix.QuareVex.General
                     return "Cannot use this method to this notification type";
                 case SocialExceptionType.RateLimitExceeded:
                     // Expects the inner exception's message to hold the retry delay in seconds;
-                    // with no inner exception this throws NullReferenceException.
+                    // with no inner exception it falls back to the enum name.
+                    if (this.InnerException == null)
+                        return this.Type.ToString();
                     return "Rate Limit Exceeded - retry in: " + this.InnerException.Message + " seconds";
                 default:
                     return this.Type.ToString();
