@@ -112,13 +112,15 @@ namespace Dortarix.QuareVex.General.Statistics.Serialization
         /// <returns>Query criteria copy</returns>
         public object Clone()
         {
-            // Only Parameter and Value or ObjValue are carried over. CriteriaValueList and
-            // ValueName are lost, so a list-based criterion clones as Value 0. The ObjValue
-            // reference is shared and not copied.
-            return 
+            // Parameter, Value or ObjValue, a copy of CriteriaValueList and ValueName are
+            // carried over. The ObjValue reference is shared and not copied.
+            StatisticsQueryCriteria copy = 
                 this.ObjValue == null ? 
                 new StatisticsQueryCriteria(this.Parameter, this.Value) : 
                 new StatisticsQueryCriteria(this.Parameter, this.ObjValue);
+            copy.CriteriaValueList = this.CriteriaValueList == null ? null : new List<int>(this.CriteriaValueList);
+            copy.ValueName = this.ValueName;
+            return copy;
         }
 
         #endregion
