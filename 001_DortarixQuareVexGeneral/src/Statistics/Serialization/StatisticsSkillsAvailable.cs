@@ -14,8 +14,8 @@ namespace Dortarix.QuareVex.General.Statistics.Serialization
         /// <param name="notReadyToAnswerException">Service error</param>
         public StatisticsSkillsAvailable(StatisticsException notReadyToAnswerException)
         {
-            // This builds an error-only instance: AgentsReadySkillLevel stays null, so ToString
-            // throws NullReferenceException on it.
+            // This builds an error-only instance: AgentsReadySkillLevel stays null, and ToString
+            // reports its count as 0.
             this.NotReadyToAnswerException = notReadyToAnswerException;
         }
 
@@ -120,7 +120,7 @@ namespace Dortarix.QuareVex.General.Statistics.Serialization
         {
             return
                 " [ Skill:" + this.SkillName +
-                " #AReady:" + this.AgentsReadySkillLevel.Count +
+                " #AReady:" + (this.AgentsReadySkillLevel == null ? 0 : this.AgentsReadySkillLevel.Count) +
                 " MinProf:" + this.MinimumProficiency.ToString() +
                 " MaxProf:" + this.MaximumProficiency.ToString() +
                 " ]";
