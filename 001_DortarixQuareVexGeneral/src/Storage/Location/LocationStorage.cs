@@ -522,6 +522,9 @@ namespace Dortarix.QuareVex.General.Storage.Location
         /// <returns><c>null</c> if the component is not registered.</returns> 
         public string GetComponentPhysicalHost(IComponent component, IPVersion version)
         {
+            if ( component == null ) {
+                return null;
+            }
             string[] urlList = null;
             // None is treated as IPv4. Any other value leaves the list null and the method returns
             // null.
@@ -611,10 +614,12 @@ namespace Dortarix.QuareVex.General.Storage.Location
         public string GetComponentPhysicalHostComplete(int inComponentID, IPVersion version)
         {
             IComponent component = GetComponent(inComponentID);
+            if ( component == null ) {
+                return null;
+            }
             string[] urlList = null;
-            // Unlike GetComponentPhysicalHost this tests flags. HasFlag(None) is always true, so
-            // any value takes the IPv4 list and the IPv6 branch is never reached.
-            if ( ((IPVersion)version).HasFlag(IPVersion.IPv4)  || ((IPVersion)version).HasFlag(IPVersion.None) ) {
+            // Unlike GetComponentPhysicalHost this tests flags. None is treated as IPv4.
+            if ( ((IPVersion)version).HasFlag(IPVersion.IPv4)  || version == IPVersion.None ) {
                 urlList = component.URLv4;
             }
             else if ( ((IPVersion)version).HasFlag(IPVersion.IPv6) ) {
