@@ -27,6 +27,7 @@ namespace Dortarix.QuareVex.General.Throttling.Data
 
         private Timer dataChangedTimer;
         private bool disposedValue;
+        private int dependencyStarted;
 
         private EventHandler<DataChangeEventArgs> onDataChanged;
 
@@ -146,7 +147,10 @@ namespace Dortarix.QuareVex.General.Throttling.Data
                 };
 
                 // Each command is registered in the finally block and disposed once it has run.
-                SqlDependency.Start(ConnectionString);
+                if (Interlocked.CompareExchange(ref dependencyStarted, 1, 0) == 0)
+                {
+                    SqlDependency.Start(ConnectionString);
+                }
             }
             finally
             {
@@ -190,7 +194,10 @@ namespace Dortarix.QuareVex.General.Throttling.Data
 
         private void UnSubscribeChanges()
         {
-            SqlDependency.Stop(ConnectionString);
+            if (Interlocked.Exchange(ref dependencyStarted, 0) == 1)
+            {
+                SqlDependency.Stop(ConnectionString);
+            }
         }
 
         private void SqlDependency_Policy_OnChange(object sender, SqlNotificationEventArgs e)
@@ -256,7 +263,6 @@ namespace Dortarix.QuareVex.General.Throttling.Data
             catch (Exception ex)
             {
                 WriteAll(Level.Exception, "<< ThrottlingDataLayer::DataChangedTimerCallback Ex:", ex.ToString());
-                throw;
             }
         }
 
