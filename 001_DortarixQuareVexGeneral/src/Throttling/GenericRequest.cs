@@ -79,6 +79,11 @@ namespace Dortarix.QuareVex.General.Throttling
                     resultException = ex.InnerException;
                     ThrottlingManager.WriteAll(Level.FullDebug, "GenericRequest.Execute + Ex: " + resultException);
             }
+            catch (Exception ex)
+            {
+                    resultException = ex;
+                    ThrottlingManager.WriteAll(Level.FullDebug, "GenericRequest.Execute + Ex: " + resultException);
+            }
             finally
             {
                 this.EndExecution = System.DateTime.Now;
