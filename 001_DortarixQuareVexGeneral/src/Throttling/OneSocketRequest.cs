@@ -97,6 +97,11 @@ namespace Dortarix.QuareVex.General.Throttling
                 ThrottlingManager.WriteAll(Level.FullDebug, "Request.Execute + Ex: " + resultException);
                 
             }
+            catch (Exception ex)
+            {
+                resultException = ex;
+                ThrottlingManager.WriteAll(Level.FullDebug, "Request.Execute + Ex: " + resultException);
+            }
             finally
             {
                 listener.SendSyncResponse(this.request, this.connectionInfo, result, resultException);
