@@ -78,7 +78,7 @@ namespace Dortarix.QuareVex.General.Throttling
             TakeoverGate = null;
             MaxSemaphoreCount = maxSemaphoreCount;
 
-            if (maxSemaphoreCount > 0) semaphore = new SemaphoreSlim(maxSemaphoreCount);
+            if (maxSemaphoreCount > 0) semaphore = new SemaphoreSlim(maxSemaphoreCount, maxSemaphoreCount);
 
             if (oldGate != null)
             {
@@ -185,6 +185,8 @@ namespace Dortarix.QuareVex.General.Throttling
             else
             {
                 Queue(request);
+                // A slot freed after the failed check is picked up by draining once more.
+                ProcessQueue();
                 // False covers both queued and rejected requests; only immediate dispatch returns
                 // true.
                 return false;
