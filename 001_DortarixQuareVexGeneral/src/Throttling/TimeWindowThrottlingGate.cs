@@ -131,8 +131,13 @@ namespace Dortarix.QuareVex.General.Throttling
             }
             catch (Exception e)
             {
-                WriteAll(Level.Error, "TimeWindowThrollingGate::ClearWindow Ex:", e);
-                throw;
+                try
+                {
+                    WriteAll(Level.Error, "TimeWindowThrollingGate::ClearWindow Ex:", e);
+                }
+                catch (Exception)
+                {
+                }
             }
         }
 
