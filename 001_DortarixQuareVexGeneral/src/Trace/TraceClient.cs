@@ -310,8 +310,9 @@ namespace Dortarix.QuareVex.General.Trace
 		}
 
 		/// <summary>
-		/// Runs at most once per client: registerRequested is set under the lock before any remote
-		/// work, so concurrent or repeated calls return early.
+		/// Runs at most once per notifier service: registerRequested is set under the lock before
+		/// any remote work, so concurrent or repeated calls return early. A failed attempt, or a
+		/// new service handed to the public overload, clears it.
 		/// </summary>
 		private void NotifierRegistration()
 		{
@@ -357,6 +358,9 @@ namespace Dortarix.QuareVex.General.Trace
 			}
 			catch (Exception e)
 			{
+				lock (this)
+					this.registerRequested = false;
+
 				EventLogWrite(this.componentName + Environment.NewLine + "TraceClient failed to register notifications!"
 					+ Environment.NewLine + e.ToString());
 			}
@@ -421,6 +425,10 @@ namespace Dortarix.QuareVex.General.Trace
 			}
 			else
 			{
+				lock (this)
+					if (notservice != this.notifierService)
+						this.registerRequested = false;
+
 				this.notifierService = notservice;
 				NotifierRegistration();
 			}
