@@ -127,7 +127,8 @@ namespace Dortarix.QuareVex.General.Trace
 				var traceDumper = new TraceDumper(reportID, module, inBaseService, traceDumperList);
 
 				traceDumperList.Add(traceDumper);
-				CopyMemory(ref traceDumper.DumpMemory, segments);
+				lock (this)
+					CopyMemory(ref traceDumper.DumpMemory, segments);
 				traceDumper.Start();
 			}
 		}
