@@ -32,7 +32,11 @@ namespace Dortarix.Tools
                             WriteLine(tracer, Level.Verbose, "Regasm argument: " + startInfo.Arguments);
                             process.StartInfo = startInfo;
                             process.Start();
-                            process.WaitForExit((int)TimeSpan.FromSeconds(10).TotalMilliseconds);
+                            if (!process.WaitForExit((int)TimeSpan.FromSeconds(10).TotalMilliseconds) || process.ExitCode != 0)
+                            {
+                                WriteLine(tracer, Level.Warning, "Failed to register assembly " + assemblyToRegister);
+                                return false;
+                            }
                             WriteLine(tracer, Level.Verbose, "Registered assembly " + assemblyToRegister);
                         }
                     }
