@@ -210,10 +210,9 @@ namespace Dortarix.Tools.MailUtilities
                 {
                     emailAddresses += emailAddressEntries[nCnt] + ";";
                 }
-                // Requires a space before '<', which ParseAddressList produces only for entries
-                // with text before the bracket. Bare addresses without brackets do not match and
-                // are dropped.
-                string regex = "(?<display>(\"[^\"]*\"))? <(?<address>\\S+@\\S+)>(,|;)?";
+                // Matches bracketed addresses with or without a display name, and bare addresses
+                // without brackets.
+                string regex = "(?<display>(\"[^\"]*\"))? ?(<(?<address>[^\\s<>]+@[^\\s<>]+)>|(?<address>[^\\s<>;,\"]+@[^\\s<>;,\"]+))(,|;)?";
                 // Each match contributes the text inside one bracket pair.
                 for (var m = Regex.Match(emailAddresses, regex); m.Success; m = m.NextMatch())
                 {
