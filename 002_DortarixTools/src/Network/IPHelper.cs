@@ -86,13 +86,13 @@ namespace Dortarix.Tools.Network
         }
 
         /// <summary>
-        /// The address text is marshalled as a wide-character string pointer, not as an inline
-        /// character buffer.
+        /// The address text is marshalled as an inline 16-byte character buffer, not as a string
+        /// pointer.
         /// </summary>
-        [StructLayout(LayoutKind.Sequential)]
+        [StructLayout(LayoutKind.Sequential, CharSet = CharSet.Ansi)]
         public struct IP_ADDRESS_STRING
         {
-            [MarshalAs(UnmanagedType.LPWStr)]
+            [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 16)]
             public string Address;
 
             public override int GetHashCode()
@@ -561,8 +561,8 @@ namespace Dortarix.Tools.Network
             IPAddress ipAddress = GetByInterface(ifx, family);
             // A loopback result means the best interface points back at this machine. The routing
             // table is then searched for another interface that covers the target.
-            if ((family == AddressFamily.InterNetwork && ipAddress.Equals(IPAddress.Loopback)) ||
-                (family == AddressFamily.InterNetworkV6 && ipAddress.Equals(IPAddress.IPv6Loopback)))
+            if ((family == AddressFamily.InterNetwork && IPAddress.Loopback.Equals(ipAddress)) ||
+                (family == AddressFamily.InterNetworkV6 && IPAddress.IPv6Loopback.Equals(ipAddress)))
             {
                 int res2 = GetOtherByRouting(address, ifx, out ifx);
                 if (res2 == NO_ERROR)
@@ -599,7 +599,7 @@ namespace Dortarix.Tools.Network
                     }
                 }
 
-                target = GetByBest(target4);
+                target = target4 == null ? GetByDefault(family) : GetByBest(target4);
             }
 
             return target;
