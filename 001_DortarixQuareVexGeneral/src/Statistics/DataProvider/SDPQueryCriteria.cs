@@ -74,13 +74,13 @@ namespace Dortarix.QuareVex.General.Statistics.DataProvider
     public object Clone()
     {
       // A null ObjValue is taken to mean an int criterion. An object criterion's Value is not
-      // carried over, and ValueName is reset to empty in both branches.
+      // carried over; ValueName is copied in both branches.
       if (ObjValue == null)
       {
-        return new SDPQueryCriteria(Parameter, Value);
+        return new SDPQueryCriteria(Parameter, Value) { ValueName = ValueName };
       }
       // The ObjValue reference is shared with the copy, not duplicated.
-      return new SDPQueryCriteria(Parameter, ObjValue);
+      return new SDPQueryCriteria(Parameter, ObjValue) { ValueName = ValueName };
     }
   }
 }
