@@ -143,7 +143,6 @@ namespace Dortarix.QuareVex.General.Throttling
             catch (Exception ex)
             {
                 WriteAll(Level.Error, "ThrottlingManager::DataChangedTimerCallback Ex:", ex.ToString());
-                throw;
             }
         }
 
