@@ -34,5 +34,11 @@ namespace Dortarix.Tools.Tests
             Assert.ThrowsAny<System.Exception>(() => SendEmail.Send("", "a@example.org", "", "", new SendEmailInfo()));
             Assert.ThrowsAny<System.Exception>(() => SendEmail.Send("127.0.0.1", "a@example.org", "", "", null));
         }
+
+        [Fact]
+        public void EmailAddressesAreTakenWithOrWithoutADisplayName()
+        {
+            Assert.Equal("a@example.org, b@example.org", Utility.GetEmailAddresses("a@example.org; \"Bob\" <b@example.org>"));
+        }
     }
 }

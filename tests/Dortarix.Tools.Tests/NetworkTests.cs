@@ -45,6 +45,8 @@ namespace Dortarix.Tools.Tests
             Assert.Equal("::1", "::1".NormalizeIP(false));
             Assert.Equal("host", "host".NormalizeIP());
             Assert.Equal(IPVersion.IPv6, AddressFamily.InterNetworkV6.ToIPVersion());
+            // a host with no address of the asked family falls back to this machine's own
+            Assert.Null(Record.Exception(() => IPHelper.GetByBest("127.0.0.1", AddressFamily.InterNetworkV6)));
 
             var listener = new TcpListener(IPAddress.Loopback, 0);
             listener.Start();

@@ -163,6 +163,7 @@ namespace Dortarix.QuareVex.General.Tests
             Assert.Equal(new[] { "http://127.0.0.1:6/" }, storage.GetComponentLocation(2006));
             Assert.Equal(5, storage.GetComponentIPEndPoint(2006, Dortarix.Tools.IPVersion.IPv4)[0].Port);
             Assert.Equal(new[] { "http://127.0.0.1:7/" }, storage.GetComponentLocation(7));
+            Assert.Null(storage.GetComponentPhysicalHostComplete(8, Dortarix.Tools.IPVersion.IPv4));
         }
 
         [Fact]

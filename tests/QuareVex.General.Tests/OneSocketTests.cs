@@ -281,6 +281,18 @@ namespace Dortarix.QuareVex.General.Tests
             return table.DataTableRows.Count;
         }
 
+        public static string ShortcutAnswersAMissingMethod()
+        {
+            Exception error = null;
+            using (var done = new ManualResetEventSlim())
+            {
+                OneSocketSender.Connect(EntityType.QuareVexStatistics).AsyncRequest(result => { error = ((OneSocketAsyncResult)result).Exception; done.Set(); },
+                    null, typeof(StatelessHandler).AssemblyQualifiedName, "Missing");
+                done.Wait(TimeSpan.FromSeconds(10));
+            }
+            return error == null ? "no answer" : error.GetType().Name;
+        }
+
         private static void StartGroupClientFor(EntityType entity)
         {
             HostingHelper.SetSystemContext();
@@ -295,6 +307,7 @@ namespace Dortarix.QuareVex.General.Tests
             using (var client = new Isolated("client"))
             {
                 Assert.Equal(3, client.Run(ProvideStatisticsInProcess));
+                Assert.Equal("MissingMethodException", client.Run(ShortcutAnswersAMissingMethod));
                 client.Run(Node.Stop);
             }
         }

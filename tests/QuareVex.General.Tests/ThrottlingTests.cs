@@ -95,6 +95,16 @@ namespace Dortarix.QuareVex.General.Tests
         }
 
         [Fact]
+        public void ARequestForAMissingMethodGetsTheErrorInItsCallback()
+        {
+            var request = new GenericRequest("instance", RequestType.Agent, 1, "user", typeof(Work).AssemblyQualifiedName, "Missing", new Work(), new object[0],
+                (r, result, error) => results[1] = error, 60000);
+            Gates(new ThrottlingConfiguration(1)).GetFrontGate(RequestType.Agent).Enqueue(request);
+            Assert.True(Isolated.Eventually(() => results.Count == 1));
+            Assert.IsType<MissingMethodException>(results[1]);
+        }
+
+        [Fact]
         public void AFullQueueRefusesTheNextRequest()
         {
             var work = new Work();
