@@ -917,8 +917,8 @@ namespace Dortarix.QuareVex.General.OneSocket
                 OneSocketRequestInfo request = (OneSocketRequestInfo)receivedObject;
 
                 Object handler = null;
-                Object blyat = null;                
-                Exception blyatException = null;
+                Object result = null;                
+                Exception resultException = null;
 
                 try
                 {
@@ -937,18 +937,18 @@ namespace Dortarix.QuareVex.General.OneSocket
 
                     try
                     {
-                        blyat = type.InvokeMember(request.MethodName, BindingFlags.InvokeMethod | BindingFlags.FlattenHierarchy | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic, null, handler, request.Arguments);
+                        result = type.InvokeMember(request.MethodName, BindingFlags.InvokeMethod | BindingFlags.FlattenHierarchy | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic, null, handler, request.Arguments);
                     }
                     catch (System.Reflection.TargetInvocationException tioEx)
                     {
-                        blyatException = tioEx.InnerException;
-                        OneSocket.WriteAll(Level.ERROR, "Ex: " + blyatException);
+                        resultException = tioEx.InnerException;
+                        OneSocket.WriteAll(Level.ERROR, "Ex: " + resultException);
                     }
 
                 }
                 catch (OneSocketException ex)
                 {
-                    blyatException = ex;
+                    resultException = ex;
                     Level traceLevel = Level.ERROR;
                     if (ex.Type == OneSocketExceptionType.RemoteObjectNotFound)
                         traceLevel = Level.VERBOSE;
@@ -956,7 +956,7 @@ namespace Dortarix.QuareVex.General.OneSocket
                 }
                 catch (Exception ex)
                 {
-                    blyatException = ex;
+                    resultException = ex;
                     OneSocket.WriteAll(Level.ERROR, "OneSocket - OneSocketListener Exception",
                                         Environment.NewLine, " Type: ", request.Type ?? "null",
                                         Environment.NewLine, " Sync: ", request.Sync.ToString(),
@@ -972,7 +972,7 @@ namespace Dortarix.QuareVex.General.OneSocket
                 finally
                 {
                     if (!storeRequest)
-                        SendSyncResponse(request, info, blyat, blyatException);
+                        SendSyncResponse(request, info, result, resultException);
                 }
             }
             else

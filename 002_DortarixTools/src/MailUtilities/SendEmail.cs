@@ -272,9 +272,9 @@ namespace Dortarix.Tools.MailUtilities
             int beginRecipient = 0, recipientEnd = 0;
             // Set when the current entry is complete and must be emitted at the end of this
             // character.
-            bool hasBrackets = false;
+            bool entryComplete = false;
             // Set when an entry closes at a separator, so the separator is left out of that entry.
-            bool isFacetSentByUs = false;
+            bool endsAtSeparator = false;
             // Returns null for null or blank input, an array otherwise, possibly empty.
             ArrayList recipients = new ArrayList();
 
@@ -315,7 +315,7 @@ namespace Dortarix.Tools.MailUtilities
                         // Brackets without '@' make the whole list invalid.
                         if (address.IndexOf('@') >= 0)
                         {
-                            hasBrackets = true;
+                            entryComplete = true;
                         }
                         else
                         {
@@ -341,8 +341,8 @@ namespace Dortarix.Tools.MailUtilities
                             string recipient = addressList.Substring(beginRecipient, recipientLen).Trim();
                             if (recipient.IndexOf('@') >= 0)
                             {
-                                isFacetSentByUs = true;
-                                hasBrackets = true;
+                                endsAtSeparator = true;
+                                entryComplete = true;
                             }
                         }
                         else
@@ -353,10 +353,10 @@ namespace Dortarix.Tools.MailUtilities
                         break;
                 }
                 // Emits the entry when one closed here or the string ends.
-                if (hasBrackets || recipientEnd + 1 >= addressList.Length)
+                if (entryComplete || recipientEnd + 1 >= addressList.Length)
                 {
                     recipientEnd = Math.Min(recipientEnd, addressList.Length - 1);
-                    int count = recipientEnd - beginRecipient + (isFacetSentByUs ? 0 : 1);
+                    int count = recipientEnd - beginRecipient + (endsAtSeparator ? 0 : 1);
                     // The Trim removes spaces left after separators.
                     string recipient = addressList.Substring(beginRecipient, count).Trim();
                     // Position 0 is excluded, so "<a@b>" is kept as it is and gets no quoted
@@ -378,8 +378,8 @@ namespace Dortarix.Tools.MailUtilities
                         recipients.Add(recipient);
                     // The next entry starts right after the closing character.
                     beginRecipient = recipientEnd + 1;
-                    isFacetSentByUs = false;
-                    hasBrackets = false;
+                    endsAtSeparator = false;
+                    entryComplete = false;
                 }
 
                 // Advancing happens here for every case, including after a quote or bracket jump.
