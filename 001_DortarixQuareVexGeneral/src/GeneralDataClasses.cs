@@ -250,7 +250,7 @@ namespace Dortarix.QuareVex.General
                     {
                         System.IO.MemoryStream ms = new System.IO.MemoryStream(eventValue, false);
                         System.Runtime.Serialization.IFormatter formatter = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter();
-                        eventValueRealObj = (object)formatter.Deserialize(ms);
+                        eventValueRealObj = formatter.Deserialize(ms);
                         ms.Close();
                         return eventValueRealObj;
                     }

@@ -619,10 +619,10 @@ namespace Dortarix.QuareVex.General.Storage.Location
             }
             string[] urlList = null;
             // Unlike GetComponentPhysicalHost this tests flags. None is treated as IPv4.
-            if ( ((IPVersion)version).HasFlag(IPVersion.IPv4)  || version == IPVersion.None ) {
+            if ( version.HasFlag(IPVersion.IPv4)  || version == IPVersion.None ) {
                 urlList = component.URLv4;
             }
-            else if ( ((IPVersion)version).HasFlag(IPVersion.IPv6) ) {
+            else if ( version.HasFlag(IPVersion.IPv6) ) {
                 urlList = component.URLv6;
             }
 
