@@ -880,7 +880,7 @@ namespace Dortarix.QuareVex.General
 				try {
 					// The timer is disabled before disposal. Exceptions are ignored, and the null
 					// reference makes repeated calls do nothing.
-					timer.Change(-1, -1);
+					timer.Change(Timeout.Infinite, Timeout.Infinite);
 					timer.Dispose();
 				}
 				catch { }

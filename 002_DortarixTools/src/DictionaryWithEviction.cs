@@ -81,7 +81,7 @@ namespace Dortarix.Tools
             if (_disposed)
                 return;
 
-            _timer.Change(-1, -1);
+            _timer.Change(Timeout.Infinite, Timeout.Infinite);
             _timer.Dispose();
             Clear();
             _timer = null;

@@ -19,11 +19,11 @@ namespace Dortarix.QuareVex.General.OneSocket
         }
         public void AsyncRequest(string type, string methodName, params object[] parameters)
         {
-            AsyncRequest(30000, true, type, methodName, parameters);
+            AsyncRequest(OneSocket.DefaultTimeout, true, type, methodName, parameters);
         }
         public void AsyncRequest(string remoteObjectID, AsyncCallback callback, object state, string type, string methodName, params object[] parameters)
         {
-            AsyncRequest(30000, remoteObjectID, callback, state, type, methodName, parameters);
+            AsyncRequest(OneSocket.DefaultTimeout, remoteObjectID, callback, state, type, methodName, parameters);
         }
 
         public void AsyncRequest(int syncTimeout, string remoteObjectID, AsyncCallback callback, object state, string type, string methodName, params object[] parameters)
@@ -43,7 +43,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
         public void AsyncRequest(string remoteObjectID, string type, string methodName, params object[] parameters)
         {
-            AsyncRequest(30000, remoteObjectID, type, methodName, parameters);
+            AsyncRequest(OneSocket.DefaultTimeout, remoteObjectID, type, methodName, parameters);
         }
 
         public object SyncRequest(string type, string methodName, params object[] parameters)

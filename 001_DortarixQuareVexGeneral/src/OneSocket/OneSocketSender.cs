@@ -411,7 +411,7 @@ namespace Dortarix.QuareVex.General.OneSocket
                 if (asyncCallbackInfo != null)
                 {
                     // Stop the timer and invoke callback
-                    asyncCallbackInfo.AsyncTimer.Change(-1, -1);
+                    asyncCallbackInfo.AsyncTimer.Change(Timeout.Infinite, Timeout.Infinite);
                     asyncCallbackInfo.CallBack(new OneSocketAsyncResult(asyncCallbackInfo.AsyncState, timesOut, exception));
                     asyncCallbackInfo.AsyncTimer.Dispose();
                 }
@@ -484,7 +484,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             {
                 CallBack = callBack,
                 AsyncState = state,
-                AsyncTimer = new Timer(CallBackTimeout, requestID, syncTimeout, -1)
+                AsyncTimer = new Timer(CallBackTimeout, requestID, syncTimeout, Timeout.Infinite)
             };
             lock (AsyncCallbacks)
             {

@@ -199,7 +199,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             {
                 if(!sender.EndPoint.Equals(OneSocketListener.EndPoint))
                 {
-                    sender.EnqueueRequest(false, false, 30000, null, callback, state, type, methodName, parameters);
+                    sender.EnqueueRequest(false, false, OneSocket.DefaultTimeout, null, callback, state, type, methodName, parameters);
                 }
             }
         }
@@ -402,7 +402,7 @@ namespace Dortarix.QuareVex.General.OneSocket
         {
             // Uses the default 30000 ms timeout.
             IPEndPoint endPoint = null;
-            EnqueueRequest(ref endPoint, true, false, 30000, callback, state, type, methodName, parameters);
+            EnqueueRequest(ref endPoint, true, false, OneSocket.DefaultTimeout, callback, state, type, methodName, parameters);
         }
 
         /// <summary>
@@ -415,7 +415,7 @@ namespace Dortarix.QuareVex.General.OneSocket
         public override void AsyncRequest(ref IPEndPoint endPoint, string type, string methodName, params object[] parameters)
         {
             // No callback. If endPoint is null, the peer chosen is written back to it.
-            EnqueueRequest(ref endPoint, true, false, 30000, null, null, type, methodName, parameters);
+            EnqueueRequest(ref endPoint, true, false, OneSocket.DefaultTimeout, null, null, type, methodName, parameters);
         }
 
         /// <summary>
@@ -442,7 +442,7 @@ namespace Dortarix.QuareVex.General.OneSocket
         public override object SyncRequest(ref IPEndPoint endPoint, string type, string methodName, params object[] parameters)
         {
             // Blocks for up to 30000 ms for the result.
-            return EnqueueRequest(ref endPoint, true, true, 30000, null, null, type, methodName, parameters);
+            return EnqueueRequest(ref endPoint, true, true, OneSocket.DefaultTimeout, null, null, type, methodName, parameters);
         }
 
         /// <summary>
@@ -469,7 +469,7 @@ namespace Dortarix.QuareVex.General.OneSocket
         public override object SyncRequest(bool canSendToOther, string type, string methodName, params object[] parameters)
         {
             IPEndPoint endPoint = null;
-            return EnqueueRequest(ref endPoint, canSendToOther, true, 30000, null, null, type, methodName, parameters);
+            return EnqueueRequest(ref endPoint, canSendToOther, true, OneSocket.DefaultTimeout, null, null, type, methodName, parameters);
         }
         /// <summary>
         /// SyncRequest
@@ -499,7 +499,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             // discardable is accepted but not passed on. The call behaves like the other blocking
             // overloads.
             IPEndPoint endPoint = null;
-            return EnqueueRequest(ref endPoint, canSendToOther, true, 30000, null, null, type, methodName, parameters);
+            return EnqueueRequest(ref endPoint, canSendToOther, true, OneSocket.DefaultTimeout, null, null, type, methodName, parameters);
         }
         /// <summary>
         /// SyncRequest

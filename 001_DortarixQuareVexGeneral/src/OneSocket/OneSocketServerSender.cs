@@ -561,7 +561,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
                 if (DisconnectDetectionTimer != null)
                 {
-                    DisconnectDetectionTimer.Change(-1, -1);
+                    DisconnectDetectionTimer.Change(Timeout.Infinite, Timeout.Infinite);
                     DisconnectDetectionTimer.Dispose();
                 }
             }
@@ -635,7 +635,7 @@ namespace Dortarix.QuareVex.General.OneSocket
             {
                 if (recoverTimer != null)
                 {
-                    recoverTimer.Change(-1, -1);
+                    recoverTimer.Change(Timeout.Infinite, Timeout.Infinite);
                     recoverTimer.Dispose();
                     recoverTimer = null;
                 }
@@ -673,7 +673,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
         public void AsyncRequest(bool canSendToOther, string type, string methodName, params object[] parameters)
         {
-            EnqueueRequest(canSendToOther, false, 30000, null, null, null, type, methodName, parameters);
+            EnqueueRequest(canSendToOther, false, OneSocket.DefaultTimeout, null, null, null, type, methodName, parameters);
         }
 
         public void AsyncRequest(string type, string methodName, params object[] parameters)
@@ -693,7 +693,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
         public void AsyncRequest(string remoteObjectID, string type, string methodName, params object[] parameters)
         {
-            AsyncRequest(30000, remoteObjectID, type, methodName, parameters);
+            AsyncRequest(OneSocket.DefaultTimeout, remoteObjectID, type, methodName, parameters);
         }
 
         public void AsyncRequest(int syncTimeout, AsyncCallback callback, object state, string type, string methodName,
@@ -711,7 +711,7 @@ namespace Dortarix.QuareVex.General.OneSocket
         public void AsyncRequest(AsyncCallback callback, object state, string type, string methodName,
             params object[] parameters)
         {
-            AsyncRequest(30000, null, callback, state, type, methodName, parameters);
+            AsyncRequest(OneSocket.DefaultTimeout, null, callback, state, type, methodName, parameters);
         }
 
         public void AsyncRequest(int syncTimeout, string remoteObjectID, AsyncCallback callback, object state, string type,
@@ -729,7 +729,7 @@ namespace Dortarix.QuareVex.General.OneSocket
         public void AsyncRequest(string remoteObjectID, AsyncCallback callback, object state, string type,
             string methodName, params object[] parameters)
         {
-            AsyncRequest(30000, remoteObjectID, callback, state, type, methodName, parameters);
+            AsyncRequest(OneSocket.DefaultTimeout, remoteObjectID, callback, state, type, methodName, parameters);
         }
 
 
@@ -746,7 +746,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
         public object SyncRequest(bool canSendToOther, string type, string methodName, params object[] parameters)
         {
-            return EnqueueRequest(canSendToOther, true, 30000, null, null, null, type, methodName, parameters);
+            return EnqueueRequest(canSendToOther, true, OneSocket.DefaultTimeout, null, null, null, type, methodName, parameters);
         }
 
         public object SyncRequest(int timeout, bool canSendToOther, string type, string methodName, params object[] parameters)
@@ -756,7 +756,7 @@ namespace Dortarix.QuareVex.General.OneSocket
 
         public object SyncRequest(string remoteObjectID, string type, string methodName, params object[] parameters)
         {
-            return SyncRequest(30000, remoteObjectID, type, methodName, parameters);
+            return SyncRequest(OneSocket.DefaultTimeout, remoteObjectID, type, methodName, parameters);
         }
         public object SyncRequest(int timeout, string remoteObjectID, string type, string methodName, params object[] parameters)
         {

@@ -76,7 +76,7 @@ namespace Dortarix.QuareVex.General.Throttling.Data
                 if (dataChangedTimer != null)
                 {
                     // Stops any pending callback before the timer is disposed.
-                    dataChangedTimer.Change(-1, -1);
+                    dataChangedTimer.Change(Timeout.Infinite, Timeout.Infinite);
                     dataChangedTimer.Dispose();
                 }
 
@@ -235,7 +235,7 @@ namespace Dortarix.QuareVex.General.Throttling.Data
                 if (dataChangedTimer == null && DataChangeDelay > 0)
                 {
                     WriteAll(Level.Verbose, ">> ThrottlingDataLayer::OnDataChanged SetTimer:", DataChangeDelay);
-                    dataChangedTimer = new Timer(DataChangedTimerCallback, null, DataChangeDelay, -1);
+                    dataChangedTimer = new Timer(DataChangedTimerCallback, null, DataChangeDelay, Timeout.Infinite);
                 }
             }
             catch (Exception ex)
@@ -254,7 +254,7 @@ namespace Dortarix.QuareVex.General.Throttling.Data
                 var timer = Interlocked.Exchange(ref dataChangedTimer, null);
                 if (timer != null)
                 {
-                    timer.Change(-1, -1);
+                    timer.Change(Timeout.Infinite, Timeout.Infinite);
                     timer.Dispose();
                 }
 
