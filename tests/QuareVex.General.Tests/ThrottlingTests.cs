@@ -42,9 +42,9 @@ namespace Dortarix.QuareVex.General.Tests
             return GateFactory.CreateGateSet(policy, null, "SYSTEM", null, null, Dispatcher);
         }
 
-        private bool Enqueue(GateSet gates, Work work, int n, int timeout = 60000)
+        private bool Enqueue(GateSet gates, Work work, int n, int timeout = 60000, string method = "Run")
         {
-            var request = new GenericRequest("instance", RequestType.Agent, 1, "user", typeof(Work).AssemblyQualifiedName, "Run", work, new object[] { n },
+            var request = new GenericRequest("instance", RequestType.Agent, 1, "user", typeof(Work).AssemblyQualifiedName, method, work, new object[] { n },
                 (r, result, error) => results[n] = (object)error ?? result, timeout);
             return gates.GetFrontGate(RequestType.Agent).Enqueue(request);
         }
@@ -97,9 +97,7 @@ namespace Dortarix.QuareVex.General.Tests
         [Fact]
         public void ARequestForAMissingMethodGetsTheErrorInItsCallback()
         {
-            var request = new GenericRequest("instance", RequestType.Agent, 1, "user", typeof(Work).AssemblyQualifiedName, "Missing", new Work(), new object[0],
-                (r, result, error) => results[1] = error, 60000);
-            Gates(new ThrottlingConfiguration(1)).GetFrontGate(RequestType.Agent).Enqueue(request);
+            Enqueue(Gates(new ThrottlingConfiguration(1)), new Work(), 1, method: "Missing");
             Assert.True(Isolated.Eventually(() => results.Count == 1));
             Assert.IsType<MissingMethodException>(results[1]);
         }
