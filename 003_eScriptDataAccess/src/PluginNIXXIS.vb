@@ -187,6 +187,7 @@ Public Class PluginNIXXIS : Implements IDisposable
 
             sDTables = sRDescription.ReadToEnd
             sRDescription.Close()
+            response2.Close()
 
             ' A body that is not a JSON array throws here. Tables is the number of array elements.
             aJArrDesc = JArray.Parse(sDTables)
@@ -237,6 +238,7 @@ Public Class PluginNIXXIS : Implements IDisposable
             'Get datas in STRING format
             Dim sDTables As String = sR.ReadToEnd
             sR.Close()
+            response.Close()
 
             ' An empty description body skips every per-table call.
             If sDTables <> String.Empty Then
@@ -273,6 +275,7 @@ Public Class PluginNIXXIS : Implements IDisposable
                         sR = New StreamReader(Stream)
                         Dim sColumnDesc As String = sR.ReadToEnd
                         sR.Close()
+                        response.Close()
 
                         '                  Si la table a au moins une colonne
                         If sColumnDesc <> String.Empty Then
