@@ -405,6 +405,7 @@ Public Class PluginDortarix
             Dim myResponse As String
             myResponse = myStreamReader.ReadToEnd
             myStreamReader.Close()
+            myHttpGetResponse.Close()
 
             If myResponse <> String.Empty Then    ''<!> ERROR 401 : token obsolete
                 Dim myJSonFinal As JObject = JObject.Parse(myResponse)
@@ -515,6 +516,7 @@ Public Class PluginDortarix
                     Dim myResponse As String
                     myResponse = myStreamReader.ReadToEnd
                     myStreamReader.Close()
+                    myHttpGetResponse.Close()
 
                     If myResponse <> String.Empty Then    ''<!> ERROR 401 : token obsolete
                         log.Error("[GetDBSchematic][myJSON_Descriptif_Table=" & myResponse)

@@ -204,6 +204,7 @@ Public Class PluginICR
                 Dim aStreamResponse As Stream = aWebresponse.GetResponseStream()
                 Dim aReader As StreamReader = New StreamReader(aStreamResponse)
                 aJsonContent = aReader.ReadToEnd()
+                aReader.Close()
                 If aJsonContent <> String.Empty Then
                     aJSON = Newtonsoft.Json.Linq.JObject.Parse(aJsonContent)
                     ' first scan table fields to get state enumerated definitions value(s)
@@ -269,6 +270,7 @@ Public Class PluginICR
                 aQueryAnswer.ErrorCode = "D33" + aWebresponse.StatusCode.ToString
                 aQueryAnswer.ErrorMessage = "Error code: " + aQueryAnswer.ErrorCode + " " + aWebresponse.StatusDescription
             End If
+            aWebresponse.Close()
         Catch ex As Exception
             aQueryAnswer.ErrorCode = "D31"
             aQueryAnswer.ErrorMessage = "Error code: " + aQueryAnswer.ErrorCode + " " + ex.Message
