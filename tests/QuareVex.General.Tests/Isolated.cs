@@ -18,9 +18,17 @@ namespace Dortarix.QuareVex.General.Tests
         private readonly AppDomain domain;
         private readonly Runner runner;
 
+        // Under mono, test classes creating domains side by side at start have seen CreateDomain
+        // fail reaching the default domain (NullReferenceException in ObjRef.ServerType), so
+        // domains are created one at a time.
+        private static readonly object creating = new object();
+
         public Isolated(string name)
         {
-            domain = AppDomain.CreateDomain(name, null, AppDomain.CurrentDomain.SetupInformation);
+            lock (creating)
+            {
+                domain = AppDomain.CreateDomain(name, null, AppDomain.CurrentDomain.SetupInformation);
+            }
             runner = (Runner)domain.CreateInstanceAndUnwrap(typeof(Runner).Assembly.FullName, typeof(Runner).FullName);
         }
 
