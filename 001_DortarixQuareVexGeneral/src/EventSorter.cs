@@ -212,18 +212,19 @@ namespace Dortarix.QuareVex.General
 		/// <param name="sequencerID">SequencerID of the sequence to stop.</param>
 		public void TerminateSequencer(int sequencerID)
 		{
-			// A held event that arrives after this point meets no last-known number. It is then
+			// An event that arrives after this point meets no last-known number. It is then
 			// treated by the first-event rules again.
 			Trace(Dortarix.Tools.Trace.Level.INFO, "[EventSorter] ", "TerminateSequencer ", "SEQ:", sequencerID.ToString());
 
 			lock (_dispatchMutex) {
 				// A sequencer, well, exists!!! lets get rid of the timer event.
 				if (_lostSequencersTimers.ContainsKey(sequencerID)) {
-					// Events still stored for this sequence are not removed here. Only the timer
-					// and the last number are dropped.
+					// The events still held for this sequence go with their timer, so a new
+					// sequence under the same ID does not receive them.
 					_lostSequencersTimers[sequencerID].StopTimer();
 					_lostSequencersTimers.Remove(sequencerID);
 				}
+				_sequencers.Remove(sequencerID);
 				if (_lastSequencerNumber.ContainsKey(sequencerID)) {
 					Trace(Dortarix.Tools.Trace.Level.VERBOSE, "[EventSorter] ", "... Erasing ", "SEQ:", sequencerID.ToString(), "...");
 					_lastSequencerNumber.Remove(sequencerID);

@@ -36,5 +36,19 @@ namespace Dortarix.QuareVex.General.Tests
             }
             Assert.Equal(new[] { "10:2", "10:3", "10:4", "10:5", "10:6", "10:7" }, delivered);
         }
+
+        [Fact]
+        public void ATerminatedSequenceDropsTheEventsItHeld()
+        {
+            var delivered = new List<string>();
+            var sorter = Sorter(delivered, 10);
+            sorter.OnAnyNotification(null, Event(10, 1, 1));
+            sorter.OnAnyNotification(null, Event(10, 1, 3));
+            sorter.TerminateSequencer(1);
+            // the sequence ID starts again: number 3 of the old sequence is not part of it
+            sorter.OnAnyNotification(null, Event(10, 1, 1));
+            sorter.OnAnyNotification(null, Event(10, 1, 2));
+            Assert.Equal(new[] { "10:1", "10:1", "10:2" }, delivered);
+        }
     }
 }

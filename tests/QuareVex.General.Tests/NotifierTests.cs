@@ -5,6 +5,7 @@ using System.Linq;
 using System.Threading;
 using BackEndStandIn;
 using Dortarix.QuareVex.General.DBChange;
+using Dortarix.QuareVex.General.OneSocket;
 using Dortarix.QuareVex.General.Remoting;
 using Dortarix.QuareVex.General.Serialization.EventValues;
 using Dortarix.QuareVex.General.Serialization.Proxys;
@@ -131,6 +132,25 @@ namespace Dortarix.QuareVex.General.Tests
             fixture.Client.Run(Listener.Send, Tuple.Create(700, -1, 0));
             Thread.Sleep(1000);
             Assert.Equal("700:0", fixture.Client.Run(Listener.Received, new[] { 700 }));
+        }
+
+        public static string RegisterThroughTheAsynchronousForm()
+        {
+            Exception error = null;
+            using (var done = new ManualResetEventSlim())
+            {
+                new NotifierServiceProxy((int)EntityType.NotifierProcess).RegisterEntityAsync(result => { error = ((OneSocketAsyncResult)result).Exception; done.Set(); },
+                    new EntityID(0), new List<NotifierServiceEventHandlerContext>());
+                if (!done.Wait(TimeSpan.FromSeconds(10)))
+                    return "no answer";
+            }
+            return error == null ? "registered" : error.GetType().Name;
+        }
+
+        [Fact]
+        public void TheAsynchronousRegistrationAnswersItsCallback()
+        {
+            Assert.Equal("registered", fixture.Client.Run(RegisterThroughTheAsynchronousForm));
         }
 
         public static Level StartTraceClient()

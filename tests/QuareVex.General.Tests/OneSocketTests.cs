@@ -178,6 +178,8 @@ namespace Dortarix.QuareVex.General.Tests
         public void PingAndServerExceptionsReachTheCaller()
         {
             Assert.Equal(0, fixture.Client.Run(() => { OneSocketSender.Connect(EntityType.QuareVexSM).Ping(); return 0; }));
+            // no IPv6 sender is configured: Connect falls back to the preferred version's
+            Assert.Equal(0, fixture.Client.Run(() => { OneSocketSender.Connect((int)EntityType.QuareVexSM, new IPEndPoint(IPAddress.IPv6Loopback, 1)).Ping(); return 0; }));
             var error = Assert.Throws<ArgumentException>(() => fixture.Client.Run(() => new ServiceDataProxy(99, (int)EntityType.QuareVexSM).ServiceName));
             Assert.Contains("99", error.Message);
         }

@@ -241,11 +241,11 @@ namespace Dortarix.QuareVex.General.OneSocket
                 EntityType et = (EntityType)componentID;
                 lock (GlobalSenders)
                 {
-                    // The indexer throws KeyNotFoundException when the component was never
-                    // configured for this IP version. Unlike the -1 path, it does not return null.
-                    oneSocketServerGroupSender = GlobalSenders[version][et];
+                    // A component never configured for this IP version gives null, as the -1 path
+                    // does, so Connect falls back to the preferred version.
+                    GlobalSenders[version].TryGetValue(et, out oneSocketServerGroupSender);
                 }
-                return oneSocketServerGroupSender.GetSender(endPoint);
+                return oneSocketServerGroupSender?.GetSender(endPoint);
             }
         }
 

@@ -23,7 +23,8 @@ namespace Dortarix.QuareVex.General.Serialization.Proxys
 
         public void RegisterEntityAsync(AsyncCallback cb, EntityID entityID, List<NotifierServiceEventHandlerContext> notifierServiceEventHandlerContextList)
         {
-            AsyncRequest(System.Reflection.MethodBase.GetCurrentMethod().Name, cb, entityID, notifierServiceEventHandlerContextList);
+            // The server registers through RegisterEntity; cb runs here once it has answered.
+            AsyncRequest<INotifierService>(cb, null, true, nameof(RegisterEntity), entityID, notifierServiceEventHandlerContextList);
         }
 
         /// <summary>
