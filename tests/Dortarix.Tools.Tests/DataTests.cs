@@ -14,13 +14,16 @@ namespace Dortarix.Tools.Tests
         public void CxmlBuildsAWellFormedDocument()
         {
             var xml = new CXML();
-            xml.BegTag("call", new NameValueCollection { { "id", "7" } });
+            xml.BegTag("call", new NameValueCollection { { "id", "7" }, { "from", "O'Neil & Co" } });
             xml.Tag("note", "a < b", true);
             xml.Tag("agent", "ann", false);
+            xml.Tag("queue", "Sales & <Support>", false);
             xml.EndTag("call");
             XmlDocument document = xml.XMLasDOM();
             Assert.Equal("7", document.DocumentElement.GetAttribute("id"));
+            Assert.Equal("O'Neil & Co", document.DocumentElement.GetAttribute("from"));
             Assert.Equal("a < b", document.DocumentElement["note"].InnerText);
+            Assert.Equal("Sales & <Support>", document.DocumentElement["queue"].InnerText);
             Assert.StartsWith("<?xml", xml.XMLWithHeader());
             Assert.Contains("\n  <agent>ann</agent>", xml.XMLWithHeader(true).Replace("\r", ""));
         }

@@ -68,8 +68,8 @@ namespace Dortarix.Tools.MailUtilities
         /// </summary>
         public static void Send(string mailURL, string mailFrom, string mailUsername, string mailPassword, SendEmailInfo content)
         {
-            // Defaults to no SSL, port 25 and no credential domain.
-            Send(mailURL, mailFrom, mailUsername, mailPassword, null, content, USE_SSL, SMTP_PORT);
+            // Defaults to port 25 and no credential domain; SSL is on when a login is sent.
+            Send(mailURL, mailFrom, mailUsername, mailPassword, null, content, USE_SSL || !string.IsNullOrEmpty(mailUsername), SMTP_PORT);
         }
 
         /// <summary>
@@ -83,7 +83,7 @@ namespace Dortarix.Tools.MailUtilities
         public static void Send(string mailURL, string mailFrom, string mailUsername, string mailPassword, string mailDomain, SendEmailInfo content)
         {
             // Same defaults as above, with a domain for the credential.
-            Send(mailURL, mailFrom, mailUsername, mailPassword, mailDomain, content, USE_SSL, SMTP_PORT);
+            Send(mailURL, mailFrom, mailUsername, mailPassword, mailDomain, content, USE_SSL || !string.IsNullOrEmpty(mailUsername), SMTP_PORT);
         }
 
         /// <summary>

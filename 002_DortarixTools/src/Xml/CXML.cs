@@ -1,4 +1,5 @@
 using System.IO;
+using System.Security;
 using System.Text;
 using System.Xml;
 using System.Xml.Linq;
@@ -30,7 +31,7 @@ namespace Dortarix.Tools.Xml
 			string r = "";
 			foreach(string key in Attributes)
 			{
-				r = r + " " + key + "='" + Attributes.Get(key) + "'";
+				r = r + " " + key + "='" + SecurityElement.Escape(Attributes.Get(key)) + "'";
 			}
 			return r;
 		}
@@ -38,12 +39,14 @@ namespace Dortarix.Tools.Xml
 		public void Tag(string Name, NameValueCollection Attributes, string Value, bool UseCDATA)
 		{
 			if (UseCDATA) Value = "<![CDATA[" + Value + "]]>";
+			else Value = SecurityElement.Escape(Value);
 			m_oXML.Append("<" + Name + GetAttributes(Attributes) + ">" + Value + "</" + Name + ">" + "\n");
 		}
 		
 		public void Tag(string Name, string Value, bool UseCDATA)
 		{
 			if (UseCDATA) Value = "<![CDATA[" + Value + "]]>";
+			else Value = SecurityElement.Escape(Value);
 			m_oXML.Append("<" + Name + ">" + Value + "</" + Name + ">" + "\n");
 		}
 
