@@ -855,9 +855,10 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 						aDataAdapter.Dispose()
 						Return oQueryAnswer
 					End If
+					myCX.Close()
 				End If
 
-				V_SQL = "SELECT * FROM " & Fct_Quote_Name(Table) & " LIMIT " & CLng(size).ToString() & " OFFSET " & CLng(from).ToString()
+				V_SQL = "SELECT * FROM " & Fct_Quote_Name(Table) & " LIMIT " & CLng(Val(size)).ToString() & " OFFSET " & CLng(Val(from)).ToString()
 
 				V_SQL = JsonHelper.PS_Set_SHA256Hash(V_SQL)
 

@@ -183,7 +183,7 @@ Public Class PluginSQL
             sql = String.Empty
             Dim Me_ANSWER As New QueryAnswer
             Try
-                sql = "SELECT REPLACE(t.name,'dbo.','') AS Table_Name,schema_name(tab.schema_id) + '.' + tab.name as [table], '.cls-'+CAST(tab.major_id as VarChar(Max)) as [ClassName] FROM sys.tables tab LEFT OUTER JOIN sys.indexes pk ON tab.object_id = pk.object_id AND pk.is_primary_key = 1 order by Table_Name"
+                sql = "SELECT REPLACE(tab.name,'dbo.','') AS Table_Name,schema_name(tab.schema_id) + '.' + tab.name as [table], '.cls-'+CAST(tab.object_id as VarChar(Max)) as [ClassName] FROM sys.tables tab LEFT OUTER JOIN sys.indexes pk ON tab.object_id = pk.object_id AND pk.is_primary_key = 1 order by Table_Name"
                 sql = JsonHelper.PS_Set_SHA256Hash(sql)
                 Dim DT As New DataTable
                 Dim CXX As New SqlConnection
@@ -268,7 +268,7 @@ Public Class PluginSQL
             Try
                 Using db = New SqlConnection(CX.ConnectionString)
                     Dim da As New SqlDataAdapter
-                    Dim sql As String = "SELECT c.* FROM information_schema.table_constraints pk inner join information_schema.key_column_usage c on c.table_name = pk.table_name and c.constraint_name = pk.constraint_name and c.table_catalog = pk.table_catalog and c.column_name = @TableName"
+                    Dim sql As String = "SELECT c.* FROM information_schema.table_constraints pk inner join information_schema.key_column_usage c on c.table_name = pk.table_name and c.constraint_name = pk.constraint_name and c.table_catalog = pk.table_catalog and pk.constraint_type = 'PRIMARY KEY' and c.table_name = @TableName"
 
                     Dim cmd As SqlCommand = db.CreateCommand()
                     Dim DT As New DataTable
@@ -297,7 +297,7 @@ Public Class PluginSQL
             Try
                 Using db = New SqlConnection(CX.ConnectionString)
                     Dim da As New SqlDataAdapter
-                    Dim sql As String = "SELECT count( * ) as Records FROM " & Table_Name & ";"
+                    Dim sql As String = "SELECT count( * ) as Records FROM " & QuoteIdentifier(Table_Name) & ";"
                     Dim cmd As SqlCommand = db.CreateCommand()
                     Dim DT As New DataTable
                     da = New SqlDataAdapter
@@ -325,19 +325,19 @@ Public Class PluginSQL
 			Try
 				Using sqlConn = New SqlConnection(CX.ConnectionString)
 					Dim da As New SqlDataAdapter
-					Dim sql As String = "CREATE TABLE dbo." & Table_Name & _
+					Dim sql As String = "CREATE TABLE dbo." & QuoteIdentifier(Table_Name) & _
 										   "(" & vbCrLf
 					sql &= "idx                     VARCHAR(40)     NOT NULL,"
 					If Table_Type = "Stamped" Then
-						sql &= "CONSTRAINT PK_" & Table_Name & " PRIMARY KEY (idx),CreationDateTime        DATETIME        NOT NULL,"
+						sql &= "CONSTRAINT " & QuoteIdentifier("PK_" & Table_Name) & " PRIMARY KEY (idx),CreationDateTime        DATETIME        NOT NULL,"
 					ElseIf Table_Type = "Protected" Then
-						sql &= "CONSTRAINT PK_" & Table_Name & " PRIMARY KEY (idx),CreationDateTime        DATETIME        NOT NULL,LastModifDateTime        DATETIME        NULL CONSTRAINT DF_" & _
-							Table_Name & "_LastModifDateTime DEFAULT GETDATE(),"
+						sql &= "CONSTRAINT " & QuoteIdentifier("PK_" & Table_Name) & " PRIMARY KEY (idx),CreationDateTime        DATETIME        NOT NULL,LastModifDateTime        DATETIME        NULL CONSTRAINT " & _
+							QuoteIdentifier("DF_" & Table_Name & "_LastModifDateTime") & " DEFAULT GETDATE(),"
 					ElseIf Table_Type = "Individual" Then
-						sql &= "CONSTRAINT PK_" & Table_Name & " PRIMARY KEY (idx),CreationDateTime        DATETIME        NOT NULL,LastModifDateTime        DATETIME        NULL CONSTRAINT DF_" & _
-							Table_Name & "_LastModifDateTime DEFAULT GETDATE(),"
+						sql &= "CONSTRAINT " & QuoteIdentifier("PK_" & Table_Name) & " PRIMARY KEY (idx),CreationDateTime        DATETIME        NOT NULL,LastModifDateTime        DATETIME        NULL CONSTRAINT " & _
+							QuoteIdentifier("DF_" & Table_Name & "_LastModifDateTime") & " DEFAULT GETDATE(),"
 					ElseIf Table_Type = "Sumhash" Then
-						sql &= "CONSTRAINT PK_" & Table_Name & " PRIMARY KEY (idx),creation_date				DATETIME 	NULL"
+						sql &= "CONSTRAINT " & QuoteIdentifier("PK_" & Table_Name) & " PRIMARY KEY (idx),creation_date				DATETIME 	NULL"
 					End If
 
 					sql &= ");"
@@ -372,10 +372,10 @@ Public Class PluginSQL
 			Dim Me_ANSWER As New QueryAnswer
 			Try
 
-					sql = "CREATE TABLE dbo." & NewTableName & _
+					sql = "CREATE TABLE dbo." & QuoteIdentifier(NewTableName) & _
 										   "(" & vbCrLf
 					sql &= "idx                     VARCHAR(40)     NOT NULL,"
-					sql &= vbCrLf & vbTab & "CONSTRAINT PK_" & NewTableName & _
+					sql &= vbCrLf & vbTab & "CONSTRAINT " & QuoteIdentifier("PK_" & NewTableName) & _
 								 			" PRIMARY KEY (idx)" & vbCrLf
 
 					MyFields = Fields.Split("@"c)
@@ -390,7 +390,7 @@ Public Class PluginSQL
 
 						If myF(5) = "true" Then myPrimary = myF(0)
 
-						sql &= "," & vbCrLf & myF(0) & " " & _
+						sql &= "," & vbCrLf & QuoteIdentifier(myF(0)) & " " & _
 									  myF(1) & " "
 						If Not myF(2) = "Max" Then
 						    sql &= "(" & Val(myF(2)).ToString & ")"
@@ -407,17 +407,18 @@ Public Class PluginSQL
 						sql &= " "
 
 						If myF(4) <> String.Empty Then
-								myDefaults &= vbCrLf & "ALTER TABLE " & NewTableName & _
-				         						 " ADD CONSTRAINT DF_" & NewTableName & "_" & myF(0) & _
-				         						 " DEFAULT " & myF(4) & " FOR " & myF(0) & ";"
+								myDefaults &= vbCrLf & "ALTER TABLE " & QuoteIdentifier(NewTableName) & _
+				         						 " ADD CONSTRAINT " & QuoteIdentifier("DF_" & NewTableName & "_" & myF(0)) & _
+				         						 " DEFAULT " & myF(4) & " FOR " & QuoteIdentifier(myF(0)) & ";"
 						End If
 
 				    Next
 
 
 				If Not myPrimary = String.Empty Then
-					sql &= vbCrLf & vbTab & "CONSTRAINT PK_" & NewTableName & _
-					                        " PRIMARY KEY (" & myPrimary & ")" & vbCrLf
+					' A table has one primary key: the flagged field takes the one that idx holds otherwise.
+					sql = sql.Replace(" PRIMARY KEY (idx)" & vbCrLf, _
+					                        " PRIMARY KEY (" & QuoteIdentifier(myPrimary) & ")" & vbCrLf)
 					sql &= ")"
 				Else
 				    sql = sql.Substring(0, sql.Length - 1) & ")"
@@ -460,7 +461,7 @@ Public Class PluginSQL
 			Dim sql As String
 			Dim Me_ANSWER As New QueryAnswer
 			Try
-					sql = "DROP TABLE " & Table_Name & ";"
+					sql = "DROP TABLE " & QuoteIdentifier(Table_Name) & ";"
 					sql &= vbCrLf
 					sql &= "DELETE FROM eINDEX WHERE tablename=@TableName"
 					sql &= ";"
@@ -502,8 +503,8 @@ Public Class PluginSQL
 					For i As Integer = 0 To Columns_list.Length - 1
 						myCol = Columns_list(i)
 						If myCol.ColumnAction = "C" Then
-							sql &= "ALTER TABLE " & Table_Name & " ADD " & _
-							myCol.ColumnName & " "
+							sql &= "ALTER TABLE " & QuoteIdentifier(Table_Name) & " ADD " & _
+							QuoteIdentifier(myCol.ColumnName) & " "
 							sql += ConvertType(myCol.ColumnType, myCol.ColumnSize)
 							If myCol.ColumnNullable.ToUpper = "TRUE" Then
 									sql &= " NULL "
@@ -512,13 +513,13 @@ Public Class PluginSQL
 							End If
 							sql &= ";"
 							If myCol.ColumnDefault <> String.Empty Then
-								sql &= "ALTER TABLE " & Table_Name & " ADD DEFAULT " & _
-									myCol.ColumnDefault & " FOR " & myCol.ColumnName & ";"
+								sql &= "ALTER TABLE " & QuoteIdentifier(Table_Name) & " ADD DEFAULT " & _
+									myCol.ColumnDefault & " FOR " & QuoteIdentifier(myCol.ColumnName) & ";"
 							End If
 						ElseIf myCol.ColumnAction = "R" Then
-							sql &= "ALTER TABLE " & Table_Name & " DROP COLUMN " & myCol.ColumnName & ";"
+							sql &= "ALTER TABLE " & QuoteIdentifier(Table_Name) & " DROP COLUMN " & QuoteIdentifier(myCol.ColumnName) & ";"
 						ElseIf myCol.ColumnAction = "M" Then
-							sql &= "ALTER TABLE " & Table_Name & " ALTER COLUMN " & myCol.ColumnName & " "
+							sql &= "ALTER TABLE " & QuoteIdentifier(Table_Name) & " ALTER COLUMN " & QuoteIdentifier(myCol.ColumnName) & " "
 							sql += ConvertType(myCol.ColumnType, myCol.ColumnSize)
 							If myCol.ColumnNullable.ToUpper = "TRUE" Then
 									sql &= " NULL "
@@ -527,8 +528,8 @@ Public Class PluginSQL
 							End If
 							sql &= ";"
 							If myCol.ColumnDefault <> String.Empty Then
-								sql &= "ALTER TABLE " & Table_Name & " ADD DEFAULT " & _
-									myCol.ColumnDefault & " FOR " & myCol.ColumnName & ";"
+								sql &= "ALTER TABLE " & QuoteIdentifier(Table_Name) & " ADD DEFAULT " & _
+									myCol.ColumnDefault & " FOR " & QuoteIdentifier(myCol.ColumnName) & ";"
 							End If
 						End If
 					Next
@@ -743,7 +744,7 @@ Public Class PluginSQL
 				DA = New SqlDataAdapter
 				Dim cmd As SqlCommand = DB.CreateCommand
 				If [from] = String.Empty And size = String.Empty Then
-					sql = "SELECT * FROM " & Table
+					sql = "SELECT * FROM " & QuoteIdentifier(Table)
 					sql = JsonHelper.PS_Set_SHA256Hash(sql)
 					cmd.CommandText = sql
 					DB.Open()
@@ -755,8 +756,9 @@ Public Class PluginSQL
 			            DT.Dispose() : DA.Dispose()
 			            Return Me_ANSWER
 		            End If
+		            DB.Close()
 		        End If
-		        sql = "SELECT * FROM " & Table & " ORDER BY idx OFFSET @From ROWS FETCH NEXT @Size ROWS ONLY"
+		        sql = "SELECT * FROM " & QuoteIdentifier(Table) & " ORDER BY idx OFFSET @From ROWS FETCH NEXT @Size ROWS ONLY"
 		        sql = JsonHelper.PS_Set_SHA256Hash(sql)
 		        cmd.CommandText = sql
 		        cmd.Parameters.AddWithValue("@From", CLng(Val([from])))
@@ -1047,7 +1049,7 @@ Public Class PluginSQL
 					nb = cmd.ExecuteNonQuery()
 					If nb > 0 Then
 						cmd.CommandText = "SELECT @@IDENTITY"
-						Dim newId As String = CStr(cmd.ExecuteScalar())
+						Dim newId As String = Convert.ToString(cmd.ExecuteScalar())
 						Me_ANSWER.JsonContent = newId
 						Me_ANSWER.ErrorCode = "REC#000"
 						Me_ANSWER.ErrorMessage &= " - record inserted"

@@ -34,6 +34,7 @@ Public Class PluginMySQLTests
         Dim Table = NewTable()
 
         Ok(Plugin.CreateFullTable(Info, Table, "ID;INT;null;0;0;1@NAME;VARCHAR;40;1;0;0@"))
+        Assert.Empty(Rows(Plugin.getFullCSV(Info, Table, "select", "", "")))
         Assert.Equal(1, Rows(Plugin.GetListTable(Info)).Count(Function(r) CStr(r("OBJECT_NAME")) = Table))
         Assert.Contains(Rows(Plugin.GetDBSchematic(Info)), Function(r) CStr(r("OBJECT_NAME")) = Table)
         Dim Columns = Rows(Plugin.GetListColumns(Info, Table)).Select(Function(r) CStr(r("NAME")) & ":" & CStr(r("NULLABLE")))
