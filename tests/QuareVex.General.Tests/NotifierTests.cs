@@ -164,7 +164,7 @@ namespace Dortarix.QuareVex.General.Tests
         {
             Assert.Equal(Level.Info, fixture.Client.Run(StartTraceClient));
             fixture.Client.Run(() => { Listener.Tracer.WriteAll(Level.Info, "remember this line"); Listener.Tracer.Report(); return 0; });
-            Assert.True(Isolated.Eventually(() => fixture.Server.Run(() => Node.StandIn.BaseService.Dumps.Values.Any(d => d.Key == "reporter" && d.Value.Contains("remember this line")))), "report");
+            Assert.True(Isolated.Eventually(() => fixture.Server.Run(() => { lock (Node.StandIn.BaseService.Dumps) return Node.StandIn.BaseService.Dumps.Values.Any(d => d.Key == "reporter" && d.Value.Contains("remember this line")); })), "report");
 
             // the profile changes on the server; the notifier tells the client to read it again
             fixture.Server.Run(() => { Node.StandIn.BaseService.Settings.TraceProfiles[2005].level = Level.Verbose; return 0; });
