@@ -69,6 +69,22 @@ namespace Dortarix.QuareVex.General.Tests
             return false;
         }
 
+        /// <summary>
+        /// Makes one asynchronous call through send and waits for its OneSocket callback: the type
+        /// name of the exception it carries, "answered" without one, or "no answer".
+        /// </summary>
+        public static string CallbackOutcome(Action<AsyncCallback> send)
+        {
+            Exception error = null;
+            using (var done = new ManualResetEventSlim())
+            {
+                send(result => { error = ((OneSocket.OneSocketAsyncResult)result).Exception; done.Set(); });
+                if (!done.Wait(TimeSpan.FromSeconds(10)))
+                    return "no answer";
+            }
+            return error == null ? "answered" : error.GetType().Name;
+        }
+
         public static byte[] Serialize(object value)
         {
             using (var stream = new MemoryStream())

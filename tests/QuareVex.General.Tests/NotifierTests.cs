@@ -5,7 +5,6 @@ using System.Linq;
 using System.Threading;
 using BackEndStandIn;
 using Dortarix.QuareVex.General.DBChange;
-using Dortarix.QuareVex.General.OneSocket;
 using Dortarix.QuareVex.General.Remoting;
 using Dortarix.QuareVex.General.Serialization.EventValues;
 using Dortarix.QuareVex.General.Serialization.Proxys;
@@ -136,21 +135,14 @@ namespace Dortarix.QuareVex.General.Tests
 
         public static string RegisterThroughTheAsynchronousForm()
         {
-            Exception error = null;
-            using (var done = new ManualResetEventSlim())
-            {
-                new NotifierServiceProxy((int)EntityType.NotifierProcess).RegisterEntityAsync(result => { error = ((OneSocketAsyncResult)result).Exception; done.Set(); },
-                    new EntityID(0), new List<NotifierServiceEventHandlerContext>());
-                if (!done.Wait(TimeSpan.FromSeconds(10)))
-                    return "no answer";
-            }
-            return error == null ? "registered" : error.GetType().Name;
+            return Isolated.CallbackOutcome(callback => new NotifierServiceProxy((int)EntityType.NotifierProcess).RegisterEntityAsync(callback,
+                new EntityID(0), new List<NotifierServiceEventHandlerContext>()));
         }
 
         [Fact]
         public void TheAsynchronousRegistrationAnswersItsCallback()
         {
-            Assert.Equal("registered", fixture.Client.Run(RegisterThroughTheAsynchronousForm));
+            Assert.Equal("answered", fixture.Client.Run(RegisterThroughTheAsynchronousForm));
         }
 
         public static Level StartTraceClient()

@@ -285,14 +285,8 @@ namespace Dortarix.QuareVex.General.Tests
 
         public static string ShortcutAnswersAMissingMethod()
         {
-            Exception error = null;
-            using (var done = new ManualResetEventSlim())
-            {
-                OneSocketSender.Connect(EntityType.QuareVexStatistics).AsyncRequest(result => { error = ((OneSocketAsyncResult)result).Exception; done.Set(); },
-                    null, typeof(StatelessHandler).AssemblyQualifiedName, "Missing");
-                done.Wait(TimeSpan.FromSeconds(10));
-            }
-            return error == null ? "no answer" : error.GetType().Name;
+            return Isolated.CallbackOutcome(callback => OneSocketSender.Connect(EntityType.QuareVexStatistics).AsyncRequest(callback,
+                null, typeof(StatelessHandler).AssemblyQualifiedName, "Missing"));
         }
 
         private static void StartGroupClientFor(EntityType entity)
