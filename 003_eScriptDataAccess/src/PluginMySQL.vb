@@ -291,8 +291,8 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 				Dim myDataAdapter As New MySqlDataAdapter()
 
 				Dim myQuery As String = "SELECT COLUMN_NAME AS NAME, DATA_TYPE AS TYPE, 
-	CASE WHEN (DATA_TYPE>='tinyint') AND (DATA_TYPE<='int') THEN COLUMN_TYPE
-		WHEN (DATA_TYPE='varchar') OR (DATA_TYPE='decimal') THEN CONCAT(DATA_TYPE,'(',CHARACTER_MAXIMUM_LENGTH,')')
+	CASE WHEN DATA_TYPE IN ('tinyint','smallint','mediumint','int','bigint') THEN COLUMN_TYPE
+		WHEN (DATA_TYPE='varchar') THEN CONCAT(DATA_TYPE,'(',CHARACTER_MAXIMUM_LENGTH,')')
 		ELSE CONCAT(DATA_TYPE,'(',NUMERIC_PRECISION,',',NUMERIC_SCALE,')') END AS LENGTH, 
 	IS_NULLABLE AS NULLABLE 
 	FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME=@table" & sDatabase
@@ -334,7 +334,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 			Using mySQLConnection As New MySqlConnection(CX.ConnectionString)
 				Dim myDataAdapter As New MySqlDataAdapter()
 
-				Dim myQuery As String = "SELECT COLUMN_NAME AS NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME=@table AND column_key='PRI'"
+				Dim myQuery As String = "SELECT COLUMN_NAME AS NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME=@table AND column_key='PRI' AND TABLE_SCHEMA=DATABASE()"
 
 				Dim myCommand As MySqlCommand = mySQLConnection.CreateCommand()
 
@@ -372,7 +372,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 			Using mySQLConnection As New MySqlConnection(CX.ConnectionString)
 				Dim myDataAdapter As New MySqlDataAdapter()
 
-				Dim myQuery As String = "SELECT TABLE_ROWS AS NB FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME=@table"
+				Dim myQuery As String = "SELECT TABLE_ROWS AS NB FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME=@table AND TABLE_SCHEMA=DATABASE()"
 
 				Dim myCommand As MySqlCommand = mySQLConnection.CreateCommand()
 
@@ -501,7 +501,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 			myQuery = JsonHelper.PS_Set_SHA256Hash(myQuery)
 
 			Dim dt_Result As New DataTable
-			Dim cxCX As New MySqlConnection
+			Using cxCX As New MySqlConnection
 			cxCX.ConnectionString = CX.ConnectionString
 
 			Using da_Query As New MySqlDataAdapter(myQuery, cxCX)
@@ -511,6 +511,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 					cmd.ExecuteNonQuery()
 					cxCX.Close()
 				End Using
+			End Using
 			End Using
 
 			oQueryAnswer.JsonContent = String.Empty
@@ -534,7 +535,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 			myQuery = "DROP TABLE " & Fct_Quote_Name(Table_Name)
 			myQuery = JsonHelper.PS_Set_SHA256Hash(myQuery)
 
-			Dim CX_USED As New MySqlConnection
+			Using CX_USED As New MySqlConnection
 			CX_USED.ConnectionString = CX.ConnectionString
 
 			Using Da_Query As New MySqlDataAdapter(myQuery, CX_USED)
@@ -544,6 +545,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 					cmd.ExecuteNonQuery()
 					CX_USED.Close()
 				End Using
+			End Using
 			End Using
 
 			oQueryAnswer.JsonContent = String.Empty
@@ -608,7 +610,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 
 			myQuery = JsonHelper.PS_Set_SHA256Hash(myQuery)
 
-			Dim tSQL As New MySqlConnection
+			Using tSQL As New MySqlConnection
 			tSQL.ConnectionString = CX.ConnectionString
 			Dim cmd As New MySqlCommand
 			cmd.Connection = tSQL
@@ -631,6 +633,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 				oQueryAnswer.ErrorMessage = "ERREUR " & oQueryAnswer.ErrorCode & " : " & ex.Message
 				Return oQueryAnswer
 			End Try
+			End Using
 
 			oQueryAnswer.JsonContent = String.Empty
 		Catch ex As Exception
@@ -749,6 +752,7 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 				oQueryAnswer.ErrorMessage = "ERREUR " & oQueryAnswer.ErrorCode & " : " & ex.Message
 			Finally
 				cmd.Dispose()
+				mySQL.Dispose()
 			End Try
 		Catch ex As Exception
 			oQueryAnswer.JsonContent = "[]"
@@ -1361,10 +1365,6 @@ UNION	SELECT TABLE_NAME AS OBJECT_NAME , 'VIEW' AS OBJECT_TYPE, TABLE_SCHEMA AS 
 		rq.InsertRequest = Replace(rq.InsertRequest, "`" & rq.Table & "`", rq.Table)
 		rq.Request = Replace(rq.Request, "`" & rq.PK & "`", rq.PK)
 		rq.InsertRequest = Replace(rq.InsertRequest, "`" & rq.PK & "`", rq.PK)
-
-		If InStr(rq.Request, " where ") > 0 Then
-			rq.Request = Replace(rq.Request, " where ", String.Empty) & " where "
-		End If
 
 		Return rq
 

@@ -431,7 +431,7 @@ Public Class PluginSQL
 				sql = JsonHelper.PS_Set_SHA256Hash(sql)
 
                 Dim DT As New DataTable
-				Dim DB As New SqlConnection
+				Using DB As New SqlConnection
 				DB.ConnectionString = CX.ConnectionString
 
 				Using DA As New SqlDataAdapter(sql, DB)
@@ -441,6 +441,7 @@ Public Class PluginSQL
 					    cmd.ExecuteNonQuery()
 					    DB.Close()
 					End Using
+				End Using
 				End Using
 				Me_ANSWER.JsonContent = String.Empty
 				Return Me_ANSWER
@@ -468,7 +469,7 @@ Public Class PluginSQL
 
 					sql = JsonHelper.PS_Set_SHA256Hash(sql)
 
-					Dim DB As New SqlConnection
+					Using DB As New SqlConnection
 					DB.ConnectionString = CX.ConnectionString
 					Using DA As New SqlDataAdapter(sql, DB)
 						Using cmd As New SqlCommand(sql)
@@ -478,6 +479,7 @@ Public Class PluginSQL
 						    cmd.ExecuteNonQuery()
 						    DB.Close()
 						End Using
+					End Using
 					End Using
 					Me_ANSWER.JsonContent = String.Empty
 					Return Me_ANSWER
@@ -536,7 +538,7 @@ Public Class PluginSQL
 
 					sql = JsonHelper.PS_Set_SHA256Hash(sql)
 
-					Dim DB As New SqlConnection
+					Using DB As New SqlConnection
 					DB.ConnectionString = CX.ConnectionString
 					Dim SQLCmd As New SqlCommand
 					SQLCmd.Connection = DB
@@ -570,6 +572,7 @@ Public Class PluginSQL
                         Me_ANSWER.ErrorMessage = "ERR_" & Me_ANSWER.ErrorCode & ": " & ex.Message
 						Return Me_ANSWER
 					End Try
+					End Using
 
 					Me_ANSWER.JsonContent = String.Empty
 					Return Me_ANSWER
@@ -677,6 +680,7 @@ Public Class PluginSQL
                     Me_ANSWER.ErrorMessage = "ERR_" & Me_ANSWER.ErrorCode & ": " & ex.Message
 				Finally
 					SQLCmd.Dispose()
+					DB.Dispose()
 				End Try
 			Catch ex As Exception
 				Me_ANSWER.JsonContent = "[]"

@@ -33,12 +33,16 @@ Public Class PluginMySQLTests
         Dim Info = Connect(Plugin)
         Dim Table = NewTable()
 
-        Ok(Plugin.CreateFullTable(Info, Table, "ID;INT;null;0;0;1@NAME;VARCHAR;40;1;0;0@"))
+        Ok(Plugin.CreateFullTable(Info, Table, "ID;INT;null;0;0;1@NAME;VARCHAR;40;1;0;0@PRICE;DECIMAL;null;1;0;0@"))
         Assert.Empty(Rows(Plugin.getFullCSV(Info, Table, "select", "", "")))
         Assert.Equal(1, Rows(Plugin.GetListTable(Info)).Count(Function(r) CStr(r("OBJECT_NAME")) = Table))
         Assert.Contains(Rows(Plugin.GetDBSchematic(Info)), Function(r) CStr(r("OBJECT_NAME")) = Table)
         Dim Columns = Rows(Plugin.GetListColumns(Info, Table)).Select(Function(r) CStr(r("NAME")) & ":" & CStr(r("NULLABLE")))
-        Assert.Equal({"ID:NO", "NAME:YES"}, Columns.OrderBy(Function(c) c).ToArray())
+        Assert.Equal({"ID:NO", "NAME:YES", "PRICE:YES"}, Columns.OrderBy(Function(c) c).ToArray())
+        Dim Lengths = Rows(Plugin.GetListColumns(Info, Table)).ToDictionary(Function(r) CStr(r("NAME")), Function(r) CStr(r("LENGTH")))
+        Assert.StartsWith("int", Lengths("ID"))
+        Assert.DoesNotContain(",", Lengths("ID"))
+        Assert.Equal("decimal(10,0)", Lengths("PRICE"))
         Assert.Single(Rows(Plugin.GetListPrimaryColumns(Info, Table)))
 
         Ok(Plugin.Insert_Query(Info, "INSERT INTO " & Table & " (ID, NAME) VALUES (1, 'Ann'), (2, 'Bob')"))
@@ -46,6 +50,7 @@ Public Class PluginMySQLTests
         Dim Selected = Rows(Plugin.Select_Query(Info, "SELECT NAME -- the names" & vbCrLf & "FROM " & Table & " ORDER BY ID"))
         Assert.Equal({"Ann", "Bea"}, Selected.Select(Function(r) CStr(r("NAME"))).ToArray())
         Assert.NotNull(Rows(Plugin.GetNbRows(Info, Table)).Single()("NB"))
+        Assert.Empty(Rows(Plugin.GetNbRows(Info, "TABLES")))
 
         Dim Found = Rows(Plugin.Search_Query(Info, Table, "[{""Column"":""NAME"",""Key"":""ea""}]"))
         Assert.Equal("Bea", CStr(Found.Single()("NAME")))
@@ -117,6 +122,8 @@ Public Class PluginMySQLTests
         Assert.Equal("Anna", CStr(Rows(Plugin.Select_A_Record(Info, Read)).Single()("NAME")))
         Assert.Single(Rows(Plugin.Select_List_Records(Info, Read)))
         Assert.Single(Rows(Plugin.Select_Datagrid_Records(Info, Read)))
+        Read.Request = "SELECT * FROM `" & Table & "` where `ID` = 1"
+        Assert.Single(Rows(Plugin.Select_List_Records(Info, Read)))
 
         Read.PK_value = String.Empty
         Assert.Equal("MSC-00011", Plugin.Select_A_Record(Info, Read).ErrorCode)
@@ -129,6 +136,13 @@ Public Class PluginMySQLTests
         Dim Info = Connect(Plugin)
         Assert.Equal("MSC-00002", Plugin.Select_Query(Info, "SELECT * FROM no_such_table").ErrorCode)
         Assert.Equal("MSC-00016", Plugin.ExecSqlRequest(Info, "SELECT * FROM no_such_table", "select", True).ErrorCode)
+        ' With one connection in the pool, a failed statement that kept its connection would leave none.
+        Info.ConnectionString &= ";Max Pool Size=1;Connection Timeout=5"
+        Assert.Equal("MSC-00019", Plugin.CheckExecSqlScript(Info, "SELECT * FROM no_such_table", True).ErrorCode)
+        Assert.Equal("MSC-00021", Plugin.CreateFullTable(Info, "no_such_table", "ID;NO_SUCH_TYPE;null;0;0;1@").ErrorCode)
+        Assert.Equal("MSC-00014", Plugin.DelTable(Info, "no_such_table").ErrorCode)
+        Assert.Equal("MSC-00018", Plugin.UpdateColumns(Info, "no_such_table", "[{""ColumnAction"":""drop"",""ColumnName"":""CITY""}]").ErrorCode)
+        Ok(Plugin.Select_Query(Info, "SELECT 1"))
         Dim Refused = Plugin.InitCX(New PluginMySQL.CX_DESCRIPTION("127.0.0.1", "escript_test", "escript", "wrong"))
         Assert.Equal("MSC-00005", Refused.ErrorCode)
     End Sub
